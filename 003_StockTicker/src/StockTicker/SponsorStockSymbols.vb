@@ -210,11 +210,11 @@ Public Class SponsorStockSymbols
                 ' Kept for the double-click hit test.
                 stk.StartPos = x
                 Select Case stk.NetChange
-                    Case Stock.NetChangeType.NotSet
+                    Case Stock.NetChangeType.Unchanged
                         br = brNormal
-                    Case Stock.NetChangeType.Down
+                    Case Stock.NetChangeType.Negitive
                         br = brNegitive
-                    Case Stock.NetChangeType.Up
+                    Case Stock.NetChangeType.Positive
                         br = brPositive
                     Case Else
                         br = brNormal

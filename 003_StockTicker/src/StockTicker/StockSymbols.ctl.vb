@@ -245,11 +245,11 @@ Public Class StockSymbols
                 stock.StartPos = CInt(XPos)
                 'Determine the color of the stock symbol
                 Select Case stock.NetChange
-                    Case GlobalModule.Stock.NetChangeType.up
+                    Case GlobalModule.Stock.NetChangeType.Unchanged
                         brStock = Me.brNormal
-                    Case GlobalModule.Stock.NetChangeType.down
+                    Case GlobalModule.Stock.NetChangeType.Negitive
                         brStock = Me.brNegitive
-                    Case GlobalModule.Stock.NetChangeType.even
+                    Case GlobalModule.Stock.NetChangeType.Positive
                         brStock = Me.brPositive
                     Case Else
                         brStock = Me.brNormal

@@ -1,0 +1,86 @@
+Imports System.Reflection
+Imports Stockticker
+Imports Stockticker.GlobalModule
+
+Public Class MarqueeTests
+
+    <Fact>
+    Public Sub NetChangeFollowsTheFirstCharactersOfThePercentText()
+        Dim st As New Stock()
+        st.NetChangePct = "-1.25"
+        Assert.Equal(Stock.NetChangeType.Negitive, st.NetChange)
+        st.NetChangePct = "+0.50"
+        Assert.Equal(Stock.NetChangeType.Positive, st.NetChange)
+        st.NetChangePct = "unch"
+        Assert.Equal(Stock.NetChangeType.Unchanged, st.NetChange)
+        st.NetChangePct = "N/A"
+        Assert.Equal(Stock.NetChangeType.Positive, st.NetChange)
+        st.NetChangePct = Nothing
+        Assert.Equal(Stock.NetChangeType.Positive, st.NetChange)
+    End Sub
+
+    <Fact>
+    Public Sub StocksLookUpTheFirstExactSymbolOrNothing()
+        Dim list As New Stocks()
+        list.Add("MSFT")
+        list.Add("IBM")
+        list.Add("MSFT")
+        Assert.Same(list(0), list("MSFT"))
+        Assert.Same(list(1), list("IBM"))
+        Assert.Null(list("msft"))
+        Assert.Null(list("XYZ"))
+    End Sub
+
+    <Fact>
+    Public Sub SymbolDialogIgnoresEmptyTextDuplicatesAndRemoveWithoutSelection()
+        Using dialog As New frmAddSymbols()
+            dialog.Show()
+            dialog.txtStockSymbol.Text = ""
+            dialog.bntAdd.PerformClick()
+            Assert.Equal(0, dialog.lstSymbols.Items.Count)
+            dialog.txtStockSymbol.Text = "MSFT"
+            dialog.bntAdd.PerformClick()
+            dialog.bntAdd.PerformClick()
+            dialog.txtStockSymbol.Text = "IBM"
+            dialog.bntAdd.PerformClick()
+            Assert.Equal(New Object() {"MSFT", "IBM"}, dialog.lstSymbols.Items.Cast(Of Object)().ToArray())
+            dialog.lstSymbols.SelectedIndex = -1
+            dialog.bntRemove.PerformClick()
+            Assert.Equal(2, dialog.lstSymbols.Items.Count)
+            dialog.lstSymbols.SelectedIndex = 0
+            dialog.bntRemove.PerformClick()
+            Assert.Equal(New Object() {"IBM"}, dialog.lstSymbols.Items.Cast(Of Object)().ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartRestoresTheStoredSettings()
+        Dim app As String = GetType(frmStockTicker).Assembly.GetName().Name
+        SaveSetting(app, "Settings", "UpdateFrequency", "300000")
+        SaveSetting(app, "Settings", "ScrollSpeed", "Fast")
+        SaveSetting(app, "Settings", "Placement", "Bottom")
+        SaveSetting(app, "Settings", "AlwaysOnTop", "Yes")
+        SaveSetting(app, "Settings", "LaunchAtStartup", "No")
+        SaveSetting(app, "Settings", "SymbolCount", "2")
+        SaveSetting(app, "Settings", "Symbol_1", "AAA")
+        SaveSetting(app, "Settings", "Symbol_2", "BBB")
+
+        Dim form As New frmStockTicker()
+        form.Show()
+        Try
+            Assert.True(form.mnuSS_ScrollSpeed_Fast.Checked)
+            Assert.False(form.mnuSS_ScrollSpeed_Medium.Checked)
+            Assert.Equal(20L, form.StockSymbols1.ScrollSpeedInterval)
+            Assert.Equal(300000L, form.SponsorStockSymbols1.UpdateFreqInterval)
+            Assert.True(form.mnuSS_Placement_Bottom.Checked)
+            Assert.False(form.mnuSS_Placement_Top.Checked)
+            Assert.Equal(form.GetDesktopHeight() - form.TableLayoutPanel1.Height, form.Top)
+            Assert.True(form.TopMost)
+            Assert.False(form.mnuSS_LaunchAtStartup.Checked)
+            Dim stocks = CType(GetType(StockSymbols).GetField("m_Stocks", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Stocks)
+            Assert.Equal(New String() {"AAA", "BBB"}, stocks.Cast(Of Stock)().Select(Function(s) s.StockSymbol).ToArray())
+        Finally
+            form.Close()
+        End Try
+    End Sub
+End Class
