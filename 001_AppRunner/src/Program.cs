@@ -13,7 +13,9 @@ namespace AppRunner {
                         var process = System.Diagnostics.Process.GetProcessById(processId);
                         // The wait is capped at 30000 ms; if the process is still running after
                         // that, the exception is raised and the application is not started.
-                        var result = process.WaitForExit(30*1000);
+                        // HasExited is polled: under Mono, WaitForExit returns at once for a
+                        // process that this one did not start.
+                        var result = System.Threading.SpinWait.SpinUntil(() => process.HasExited, 30*1000);
                         if (!result) {
                             throw new System.ApplicationException($"Wait for parent process {processId} to exit failed!");
                         }

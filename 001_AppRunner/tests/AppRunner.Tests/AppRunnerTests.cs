@@ -27,17 +27,14 @@ public class AppRunnerTests
     }
 
     [Fact]
-    public void InstallStartsTheFileOnceTheProcessHasExited()
+    public void InstallWaitsForTheProcessToExitThenStartsTheFile()
     {
         var (script, mark) = MakeScript();
-        int finishedPid;
-        using (var finished = Process.Start(new ProcessStartInfo("true") { UseShellExecute = false }))
+        using (var running = Process.Start(new ProcessStartInfo("sleep", "2") { UseShellExecute = false }))
         {
-            finished.WaitForExit();
-            finishedPid = finished.Id;
+            Assert.Equal(0, Run(running.Id.ToString(), "install", "\"" + script + "\""));
+            Assert.True(running.HasExited);
         }
-
-        Assert.Equal(0, Run(finishedPid.ToString(), "install", "\"" + script + "\""));
         for (var i = 0; i < 50 && !File.Exists(mark); i++) System.Threading.Thread.Sleep(100);
         Assert.True(File.Exists(mark));
     }
