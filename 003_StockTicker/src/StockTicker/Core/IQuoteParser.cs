@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using StockTicker.Utility;
 
-namespace StockTicker.Core
+namespace StockTicker.Components.QuoteRetriever
 {
     internal interface IQuoteParser
     {

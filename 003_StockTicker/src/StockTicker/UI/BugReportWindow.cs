@@ -7,7 +7,6 @@ using NLog;
 
 using StockTicker.Components.BugReporter;
 using StockTicker.Controls;
-using StockTicker.Resources;
 
 namespace StockTicker.UI
 {

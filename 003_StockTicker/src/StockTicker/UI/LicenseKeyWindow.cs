@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Diagnostics;
 
 using StockTicker.Utility;
-using StockTicker.Resources;
 using StockTicker.Core.Utility;
 using StockTicker.Controls;
 

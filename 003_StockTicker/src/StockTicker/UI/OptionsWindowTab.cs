@@ -1,6 +1,8 @@
 namespace StockTicker.UI
 {
+    using System.Collections.Generic;
     using System.Windows.Forms;
+    using StockTicker.Components;
 
     using StockTicker.Controls;
     using StockTicker.Utility;
@@ -8,6 +10,23 @@ namespace StockTicker.UI
     public class OptionsWindowTab : CustomTab
     {
         public OptionsWindowTab()
+        {
+        }
+
+        public virtual void LoadSettings(Settings settings, ComponentManager componentManager)
+        {
+        }
+
+        public virtual void SaveSettings(Settings settings, ComponentManager componentManager)
+        {
+        }
+
+        public virtual bool CanSave()
+        {
+            return true;
+        }
+
+        public virtual void SettingChanged(object sender, List<string> names)
         {
         }
 

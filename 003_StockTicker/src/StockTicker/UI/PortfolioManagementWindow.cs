@@ -8,6 +8,7 @@ namespace StockTicker.UI
     using StockTicker.Components.Portfolios;
     using StockTicker.Controls;
     using StockTicker.Utility;
+    using Main.CustomTabs;
 
     using Control = System.Windows.Forms.Control;
 

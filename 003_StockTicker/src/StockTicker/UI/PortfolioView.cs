@@ -24,13 +24,13 @@ namespace StockTicker.UI
 
         // Values
 
-        public static readonly string ErrorColorSetting = "ErrorColorSetting";
-        public static readonly string ColumnsString = "ColumnsString";
-        public static readonly string AlwaysOnTopSetting = "AlwaysOnTopSetting";
-        public static readonly string ForegroundColorSetting = "ForegroundColorSetting";
-        public static readonly string BackgroundColorSetting = "BackgroundColorSetting";
-        public static readonly string FontSetting = "FontSetting";
-        public static readonly string FontSizeSetting = "FontSizeSetting";
+        public static readonly string ErrorColorSetting = "PortfolioView:ErrorColor";
+        public static readonly string ColumnsString = "PortfolioView:Columns";
+        public static readonly string AlwaysOnTopSetting = "PortfolioView:AlwaysOnTop";
+        public static readonly string ForegroundColorSetting = "PortfolioView:ForegroundColor";
+        public static readonly string BackgroundColorSetting = "PortfolioView:BackgroundColor";
+        public static readonly string FontSetting = "PortfolioView:Font";
+        public static readonly string FontSizeSetting = "PortfolioView:FontSize";
         public static readonly string DefaultColumns =
             QuoteFormatter.Symbol + QuoteFormatter.CompanyName + QuoteFormatter.Price + QuoteFormatter.Volume +
             QuoteFormatter.PercentChange + QuoteFormatter.AmountChange + QuoteFormatter.Note;
@@ -249,7 +249,7 @@ namespace StockTicker.UI
                     // Every visible cell gets an explicit ForeColor on each pass. A row reused
                     // from a red or green state, or from an error state, would otherwise keep its
                     // old colour.
-                    if (quote.Status == QuoteStatus.Success)
+                    if (quote.Status == QuoteStatus.Ok)
                     {
                         row.Cells[symbolColumn.Index].Value = formatter.FormatSymbol(quote).Text;
                         var name = formatter.FormatName(quote);
@@ -416,7 +416,7 @@ namespace StockTicker.UI
                 Quote quote = row.Tag as Quote;
 
                 // if it's a success and there's an event handler
-                if (quote != null && quote.Status == QuoteStatus.Success && onQuoteDoubleClicked != null)
+                if (quote != null && quote.Status == QuoteStatus.Ok && onQuoteDoubleClicked != null)
                 {
                     // The Quote itself is passed as the sender so that handlers can read it
                     // directly.

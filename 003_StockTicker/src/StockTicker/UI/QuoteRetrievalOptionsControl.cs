@@ -45,9 +45,9 @@ namespace StockTicker.UI
 			// The number and its unit are stored apart; the unit is kept as an index into the
 			// period list.
 			this.refreshEverytextBox.Text = string.Empty + settings.Get<int>(Components.QuoteRetriever.QuoteRetriever.RefreshEveryNumberSetting);
-			// The index relies on the item order Milliseconds, Seconds, Minutes, Hours, so 2 means
-			// Minutes. Reordering those items changes the meaning of stored values, and an index
-			// outside 0 to 3 throws.
+			// The index relies on the item order Seconds, Minutes, Hours, Days, that of
+			// QuoteRetriever.Periods, so 1 means Minutes. Reordering those items changes the meaning
+			// of stored values, and an index outside 0 to 3 throws.
 			this.refreshPeriodComboBox.SelectedIndex = settings.Get<int>(Components.QuoteRetriever.QuoteRetriever.RefreshEveryPeriodSetting);
 
 			// A stored value matching neither source leaves the designer default, Yahoo, checked.
@@ -179,10 +179,10 @@ namespace StockTicker.UI
 			this.refreshPeriodComboBox.FormattingEnabled = true;
 			this.refreshPeriodComboBox.Items.AddRange(new object[]
 			{
-				"Milliseconds",
 				"Seconds",
 				"Minutes",
-				"Hours"
+				"Hours",
+				"Days"
 			});
 			this.refreshPeriodComboBox.Location = new System.Drawing.Point(169, 8);
 			this.refreshPeriodComboBox.Name = "refreshPeriodComboBox";

@@ -316,7 +316,7 @@ namespace StockTicker.UI
 
       QuoteRetriever quoteRetriever = componentManager.Get<QuoteRetriever>();
       // Quotes are refreshed only after the portfolio holds the new symbols.
-      quoteRetriever.RefreshQuotes();
+      quoteRetriever.ForceUpdate();
     }
     /// <summary>
     /// Reset the add user control

@@ -35,8 +35,8 @@ namespace StockTicker.UI
                 // The key is copied to a local so each item's click handler keeps the key it was
                 // built with.
                 string key = command.Key;
-                // The key is also stored in Tag so the Popup handler can pick out the "show",
-                // "portfolio" and "license" items.
+                // The key is also stored in Tag so the Popup handler can pick out the "/show",
+                // "/togglePortfolio" and "/license" items.
                 menu.Tag = key;
                 menu.Click += delegate { new IPCCommandManager().HandleCommand(key); };
                 _contextMenu.MenuItems.Add(menu);
@@ -49,15 +49,15 @@ namespace StockTicker.UI
                     foreach (MenuItem menuItem in _contextMenu.MenuItems)
                     {
                         // Every item gets a string Tag above, so this cast always succeeds.
-                        if ((string)menuItem.Tag == "show")
+                        if ((string)menuItem.Tag == "/show")
                         {
                             menuItem.Checked = _componentManager.Get<TickerWindowController>().Visible;
                         }
-                        else if ((string)menuItem.Tag == "portfolio")
+                        else if ((string)menuItem.Tag == "/togglePortfolio")
                         {
                             menuItem.Checked = _componentManager.Get<PortfolioViewController>().Visible;
                         }
-                        else if ((string)menuItem.Tag == "license")
+                        else if ((string)menuItem.Tag == "/license")
                         {
                             // This is re-checked on each popup, so the license item disappears as
                             // soon as the user becomes licensed.

@@ -176,7 +176,7 @@ namespace StockTicker.UI {
             return true;
         }
 
-        internal void SetFont(string fontName) {
+        internal void SelectFont(string fontName) {
             comboBoxFonts.SelectFontByName(fontName);
         }
     }

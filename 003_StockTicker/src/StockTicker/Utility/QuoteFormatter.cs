@@ -5,7 +5,7 @@ using NLog;
 namespace StockTicker.Utility
 {
     /// <summary>
-    /// Formats the data in a <see cref="Quote"/> according to a set of formatting characters.
+    /// Formats the data in a <see cref="Quote"/> according to a set of formatting tokens.
     /// </summary>
     public class QuoteFormatter
     {
@@ -20,6 +20,8 @@ namespace StockTicker.Utility
         public static readonly string Direction;
         public static readonly string Note;
         public static readonly string DefaultFormat;
+        public static readonly string TabDelimiter;
+        public static readonly string PipeDelimiter;
         private string mFormat;
 
         /// <summary>
@@ -42,9 +44,8 @@ namespace StockTicker.Utility
             // quotes.
             if (formatSpecifier == null)
                 throw new ArgumentNullException("Incorrect format specifier.");
-            foreach (char character in formatSpecifier)
+            foreach (string s in Tokens(formatSpecifier))
             {
-                string s = character.ToString();
                 if (s != Symbol && s != Price && s != Volume
                     && s != PercentChange && s != AmountChange 
                     && s != CompanyName && s != Direction
@@ -72,6 +73,8 @@ namespace StockTicker.Utility
             AmountChange = "$amount";
             Direction = "$direction";
             Note = "$note";
+            TabDelimiter = "\t";
+            PipeDelimiter = "|";
             DefaultFormat = String.Format("{0}{1}{2}{3}{4}{5}{6}{7}", 
                 Symbol, CompanyName, Price, Direction, Volume, PercentChange, AmountChange, Note);
         }
@@ -134,9 +137,8 @@ namespace StockTicker.Utility
                 return;
             }
 
-            for (int i = 0; i < mFormat.Length; i++)
+            foreach (string s in Tokens(mFormat))
             {
-                string s = mFormat[i].ToString();
                 TickerSymbol formatted = null;
 
                 if (s.Equals(QuoteFormatter.Symbol))
@@ -181,6 +183,19 @@ namespace StockTicker.Utility
                     formatted.Quote = quote;
                     formattedArray.Add(formatted);
                 }
+            }
+        }
+
+        /// <summary>
+        /// The pieces of a format string: each token starts with '$', and any text before the first
+        /// one is a piece of its own.
+        /// </summary>
+        private static IEnumerable<string> Tokens(string format)
+        {
+            foreach (string piece in System.Text.RegularExpressions.Regex.Split(format, @"(?=\$)"))
+            {
+                if (piece.Length > 0)
+                    yield return piece;
             }
         }
 

@@ -37,9 +37,9 @@ namespace StockTicker.Components.QuoteRetriever {
         public static readonly int MinRefreshInterval = 1;
         public static readonly int MaxRefreshInterval = 99;
 
-        public static string RefreshEveryNumberSetting = "refreshEveryNumber";
-        public static string RefreshEveryPeriodSetting = "refreshEveryPeriod";
-        public static string QuoteSourceSetting = "quoteSource";
+        public static string RefreshEveryNumberSetting = "QuoteRetriever:refreshEveryNumber";
+        public static string RefreshEveryPeriodSetting = "QuoteRetriever:refreshEveryPeriod";
+        public static string QuoteSourceSetting = "QuoteRetriever:quoteSource";
 
         private readonly Dictionary<QuoteSource, bool> sourceStatus = new Dictionary<QuoteSource, bool>();
         private IQuoteDownloader downloader;

@@ -18,12 +18,12 @@ namespace StockTicker.Components.Updater
     /// <summary>
     /// Checks for software updates, downloads them, and asks operating system to install them.
     /// </summary>
-    public class UpdateManager : IComponent
+    public class UpdateManager : StockTicker.Components.IComponent
     {
-        private static readonly string KEY_DAYS = "autoupdate_days";
-        private static readonly string KEY_UPDATEWHEN = "autoupdate_when";
-        private static readonly string KEY_IGNOREDUPDATES = "autoupdate_ignvers";
-        private static readonly string KEY_AUTOUPDATE_LASTCHECK = "autoupdate_lastcheck";
+        private static readonly string KEY_DAYS = "autoupdate:days";
+        private static readonly string KEY_UPDATEWHEN = "autoupdate:when";
+        private static readonly string KEY_IGNOREDUPDATES = "autoupdate:ignvers";
+        private static readonly string KEY_AUTOUPDATE_LASTCHECK = "autoupdate:lastcheck";
         private static Logger logger = LogManager.GetCurrentClassLogger();
         // Triggered when a check for updates has completed
         public event OnCheckForUpdatesCompleteHandler OnCheckForUpdatesComplete;
@@ -234,7 +234,7 @@ namespace StockTicker.Components.Updater
             // Download is asynchronous - so we need to fire the event here to say that download has completed
             UpdateManager.UpdateDownloadedEventArgs args = new UpdateManager.UpdateDownloadedEventArgs();
 
-            args.Result = (e.Error == null) ? DownloadUpdateResult.DownloadComplete : DownloadUpdateResult.DownloadFailed;
+            args.Result = (e.Error == null) ? DownloadUpdateResult.DownloadSuccessful : DownloadUpdateResult.DownloadFailed;
             args.UpdateName = this.updateName;
             args.Error = e.Error;
 
@@ -287,7 +287,7 @@ namespace StockTicker.Components.Updater
             }
 
             this.isRunning = true;
-            if (this.updateSettings.When == WhenToCheckForUpdates.Never)
+            if (this.updateSettings.When == WhenToCheckForUpdates.Off)
             {
                 logger.Info("** Configured to never automatically check for Updates.  UpdateManager is not going to be started.");
             }

@@ -10,7 +10,7 @@ namespace StockTicker.Components.WindowBehavior
     /// Accepts a window (with additional IWindowbehaviorTarget interface) and attachs all the
     /// associated window-behavior classes to it.
     /// </summary>
-    public class WindowBehaviorManager : IComponent
+    public class WindowBehaviorManager : StockTicker.Components.IComponent
     {
         /// <summary>
         /// Lets the various window behavior objects know if some other object is handling a mousedown event

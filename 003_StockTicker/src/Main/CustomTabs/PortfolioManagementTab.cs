@@ -8,14 +8,15 @@ using NLog;
 using StockTicker.Utility;
 using StockTicker.Controls;
 using StockTicker.Components.Portfolios;
+using StockTicker.Properties;
 
 namespace Main.CustomTabs
 {
     /// <summary>
     /// Tab that edits one portfolio's holdings in a grid and reports the number of cells currently
-    /// holding an error through StatRenderEvent.
+    /// holding an error through DeletableCountChanged.
     /// </summary>
-    internal sealed class PortfolioViewTab : CustomTab
+    internal sealed class PortfolioManagementTab : CustomTab
     {
         private static NLog.Logger _logger = LogManager.GetCurrentClassLogger();
 
@@ -34,21 +35,21 @@ namespace Main.CustomTabs
         private CustomTextBoxColumn _numSharesColumn;
         private CustomTextBoxColumn _priceColumn;
         private CustomTextBoxColumn _commsColumn;
-        public Form Form = null;
+        public new Form ParentForm = null;
 
         /// <summary>
-        /// Carries the current error count to StatRenderEvent subscribers.
+        /// Carries the current error count to DeletableCountChanged subscribers.
         /// </summary>
-        public sealed class StatRenderEventArgs: EventArgs
+        public sealed class DeletableCountChangedEventArgs: EventArgs
         {
             public int errors;
-            public StatRenderEventArgs(int e)
+            public DeletableCountChangedEventArgs(int e)
             {
                 errors = e;
             }
         }
-        public delegate void StatRenderEventHandler(object sender, StatRenderEventArgs e);
-        public event StatRenderEventHandler StatRenderEvent;
+        public delegate void DeletableCountChangedHandler(object sender, DeletableCountChangedEventArgs e);
+        public event DeletableCountChangedHandler DeletableCountChanged;
 
         private void InitializeComponent()
         {
@@ -81,7 +82,7 @@ namespace Main.CustomTabs
             this._nameTextBox.TextChanged += new EventHandler((o, e) =>
             {
                 this.Title = _nameTextBox.Text;
-                if (Form != null) Form.Invalidate();
+                if (ParentForm != null) ParentForm.Invalidate();
             });
 
             this._portfolioGrid.AllowUserToOrderColumns = true;
@@ -160,7 +161,7 @@ namespace Main.CustomTabs
         }
         #endregion
 
-        public PortfolioViewTab(string caption, List<Stock> stocks)
+        public PortfolioManagementTab(string caption, List<Stock> stocks)
         {
             InitializeComponent();
 
@@ -354,19 +355,19 @@ namespace Main.CustomTabs
         }
 
         /// <summary>
-        /// Raises StatRenderEvent only when it has subscribers.
+        /// Raises DeletableCountChanged only when it has subscribers.
         /// </summary>
         private void OnStatRender(int e)
         {
-            if (StatRenderEvent != null)
+            if (DeletableCountChanged != null)
             {
-                StatRenderEvent(this, new StatRenderEventArgs(e));
+                DeletableCountChanged(this, new DeletableCountChangedEventArgs(e));
             }
         }
 
-        public int GetStatus()
+        public int FixedStockCount
         {
-            return _errors;
+            get { return _errors; }
         }
 
         /// <summary>

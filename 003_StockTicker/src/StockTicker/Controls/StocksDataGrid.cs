@@ -1,0 +1,9 @@
+namespace StockTicker.Controls
+{
+    /// <summary>
+    /// The grid that edits one portfolio's stocks.
+    /// </summary>
+    public class StocksDataGrid : CustomDataGridView
+    {
+    }
+}
