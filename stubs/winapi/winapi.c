@@ -1,7 +1,9 @@
 /*
- * Stand-in for the Windows DLLs user32 and shell32 (the calls frmTemplateForm makes), for Mono on
- * Linux. Mono loads it in their place through the dllmap entries (os="!windows") in App.config.
- * The desktop is the X display's screen; there is no taskbar window and no app bar state.
+ * Stand-in for the Windows DLLs user32, shell32 and gdi32 (the calls of frmTemplateForm and of the
+ * C# library's Windows and NativeMethods classes), for Mono on Linux. Mono loads it in their place
+ * through the dllmap entries (os="!windows") in 003_StockTicker/src/App.config and
+ * 003_StockTicker/lib/StockTicker.Library.dll.config. The desktop is the X display's screen; there
+ * is no taskbar window and no app bar state; regions are libgdiplus regions.
  * Built by build.sh: gcc -shared -fPIC -o bin/libwinapi.so winapi.c -ldl
  */
 #include <dlfcn.h>
@@ -42,3 +44,36 @@ int GetWindowRect(int hWnd, RECT *rect)
 
 /* ABM_GETSTATE and the rest: no auto-hide, no on-top flags. */
 int SHAppBarMessage(int message, void *data) { return 0; }
+
+/* ShowWindow: Mono's own window code shows and hides its windows; this shows nothing itself. */
+int ShowWindow(void *hWnd, int command) { return 0; }
+
+/*
+ * CreateRoundRectRgn: Mono's Region.FromHrgn takes a libgdiplus region (GpRegion *) as the handle,
+ * so the rounded rectangle is built as a libgdiplus path of four corner arcs and four edges.
+ */
+void *CreateRoundRectRgn(int left, int top, int right, int bottom, int widthEllipse, int heightEllipse)
+{
+    void *gdiplus = dlopen("libgdiplus.so.0", RTLD_LAZY), *path = NULL, *region = NULL;
+    int (*createPath)(int, void **), (*addArc)(void *, float, float, float, float, float, float);
+    int (*closeFigure)(void *), (*createRegion)(void *, void **), (*deletePath)(void *);
+    float w = widthEllipse, h = heightEllipse, r = right, b = bottom;
+
+    if (gdiplus == NULL)
+        return NULL;
+    createPath = (int (*)(int, void **))dlsym(gdiplus, "GdipCreatePath");
+    addArc = (int (*)(void *, float, float, float, float, float, float))dlsym(gdiplus, "GdipAddPathArc");
+    closeFigure = (int (*)(void *))dlsym(gdiplus, "GdipClosePathFigure");
+    createRegion = (int (*)(void *, void **))dlsym(gdiplus, "GdipCreateRegionPath");
+    deletePath = (int (*)(void *))dlsym(gdiplus, "GdipDeletePath");
+    if (!createPath || !addArc || !closeFigure || !createRegion || !deletePath || createPath(0, &path) != 0)
+        return NULL;
+    addArc(path, left, top, w, h, 180, 90);
+    addArc(path, r - w, top, w, h, 270, 90);
+    addArc(path, r - w, b - h, w, h, 0, 90);
+    addArc(path, left, b - h, w, h, 90, 90);
+    closeFigure(path);
+    createRegion(path, &region);
+    deletePath(path);
+    return region;
+}
