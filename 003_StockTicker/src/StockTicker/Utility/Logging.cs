@@ -32,8 +32,7 @@ namespace StockTicker.Utility
 			    var fileTarget = new FileTarget();
 			    // The log goes in the same per-user folder that Storage.GetStoragePath uses for
 			    // settings, named after company and product.
-			    fileTarget.FileName = Environment.GetEnvironmentVariable("LOCALAPPDATA") + "/" + 
-				    ProductInfo.GetCompany() + "/" + ProductInfo.GetName() + "/" + LogFileName;
+			    fileTarget.FileName = System.IO.Path.Combine(Storage.GetStoragePath(), LogFileName);
 			    // Timestamps are in UTC. The colons in the format are escaped so NLog does not
 			    // read them as layout option separators.
 			    fileTarget.Layout = @"${date:universalTime=true:format=yyyy-MM-dd HH\:mm\:ss} ${logger} ${callsite}:${level}: ${message}";

@@ -81,6 +81,11 @@ namespace StockTicker.Components.QuoteRetriever {
             sourceStatus[QuoteSource.Msn] = true;
             sourceStatus[QuoteSource.Yahoo] = true;
 
+            // Defaults for the first run: Yahoo, every 30 seconds.
+            this.settings.SetIfNonexistent(QuoteSourceSetting, (int)QuoteSource.Yahoo);
+            this.settings.SetIfNonexistent(RefreshEveryNumberSetting, 30);
+            this.settings.SetIfNonexistent(RefreshEveryPeriodSetting, (int)Periods.Seconds);
+
             // Just in case
             if (this.settings.Get<int>(RefreshEveryNumberSetting) == 0) {
                 // A zero would make NextRefreshAt return the current time, so a refresh would run

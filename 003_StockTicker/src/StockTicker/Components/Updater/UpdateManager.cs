@@ -253,10 +253,10 @@ namespace StockTicker.Components.Updater
             {
                 logger.Info("About to shut down and run installer");
 
-                // start VDK and tell it about the downloaded file
+                // start AppRunner (beside this program) and tell it about the downloaded file
                 ProcessStartInfo startInfo = new ProcessStartInfo();
-                startInfo.FileName = "VDK.exe";
-                startInfo.Arguments = System.Diagnostics.Process.GetCurrentProcess().Id + " \"" + this.updateLocalFilePath + "\" -startapp";
+                startInfo.FileName = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AppRunner.exe");
+                startInfo.Arguments = System.Diagnostics.Process.GetCurrentProcess().Id + " install \"" + this.updateLocalFilePath + "\"";
                 Process.Start(startInfo);
 
                 // shut down

@@ -1,0 +1,10 @@
+namespace StockTicker
+{
+    /// <summary>
+    /// State of the running program.
+    /// </summary>
+    public static class Globals
+    {
+        public static bool IsApplicationRunning { get; set; }
+    }
+}
