@@ -45,8 +45,38 @@ int GetWindowRect(int hWnd, RECT *rect)
 /* ABM_GETSTATE and the rest: no auto-hide, no on-top flags. */
 int SHAppBarMessage(int message, void *data) { return 0; }
 
-/* ShowWindow: Mono's own window code shows and hides its windows; this shows nothing itself. */
-int ShowWindow(void *hWnd, int command) { return 0; }
+/*
+ * ShowWindow: the window is one of Mono's own, so it is shown by Mono's window code, called back
+ * through Mono's embedding API: Control.FromHandle(hWnd).Visible = (command != SW_HIDE), then
+ * Refresh() so that it is painted at once.
+ */
+int ShowWindow(void *hWnd, int command)
+{
+    void *self = dlopen(NULL, RTLD_LAZY), *image, *control, *fromHandle, *setVisible, *refresh, *window;
+    void *(*imageLoaded)(const char *), *(*classFromName)(void *, const char *, const char *);
+    void *(*methodFromName)(void *, const char *, int), *(*invoke)(void *, void *, void **, void **);
+    int visible = command != 0;
+    void *args[1];
+
+    imageLoaded = (void *(*)(const char *))dlsym(self, "mono_image_loaded");
+    classFromName = (void *(*)(void *, const char *, const char *))dlsym(self, "mono_class_from_name");
+    methodFromName = (void *(*)(void *, const char *, int))dlsym(self, "mono_class_get_method_from_name");
+    invoke = (void *(*)(void *, void *, void **, void **))dlsym(self, "mono_runtime_invoke");
+    if (!imageLoaded || !classFromName || !methodFromName || !invoke
+        || (image = imageLoaded("System.Windows.Forms")) == NULL
+        || (control = classFromName(image, "System.Windows.Forms", "Control")) == NULL
+        || (fromHandle = methodFromName(control, "FromHandle", 1)) == NULL
+        || (setVisible = methodFromName(control, "set_Visible", 1)) == NULL
+        || (refresh = methodFromName(control, "Refresh", 0)) == NULL)
+        return 0;
+    args[0] = &hWnd;
+    if ((window = invoke(fromHandle, NULL, args, NULL)) == NULL)
+        return 0;
+    args[0] = &visible;
+    invoke(setVisible, window, args, NULL);
+    invoke(refresh, window, NULL, NULL);
+    return 1;
+}
 
 /*
  * CreateRoundRectRgn: Mono's Region.FromHrgn takes a libgdiplus region (GpRegion *) as the handle,
