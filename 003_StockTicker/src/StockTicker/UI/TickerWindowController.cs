@@ -55,6 +55,8 @@ namespace StockTicker.UI
                 window.Bounds = new Rectangle(screen.Left, screen.Top, screen.Width, window.Height);
             }
             LoadWindowSize();
+            if (HasSavedVisibility)
+                LoadWindowVisibility();
 
             behaviorManager = new WindowBehaviorManager(window, settings, true, true, true);
 
