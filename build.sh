@@ -1,7 +1,10 @@
 #!/usr/bin/env bash
-# Builds every program and test project, and the native stand-in of stubs/winapi.
+# Builds every program and test project, the native stand-in of stubs/winapi and the installer
+# stand-in that stubs/web serves.
 set -euo pipefail
 cd "$(dirname "$0")"
 mkdir -p stubs/winapi/bin
 gcc -shared -fPIC -o stubs/winapi/bin/libwinapi.so stubs/winapi/winapi.c -ldl
+mkdir -p stubs/web/bin
+mcs -nologo -out:stubs/web/bin/StockTickerSetup.exe stubs/web/StockTickerSetup.cs
 dotnet build StockTicker.slnx -nologo -v quiet "$@"

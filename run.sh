@@ -23,6 +23,6 @@ if ! (exec 3<>"/dev/tcp/127.0.0.1/$port") 2>/dev/null; then
 fi
 export http_proxy="http://127.0.0.1:$port/" no_proxy=
 export LD_LIBRARY_PATH="$root/stubs/winapi/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" MONO_IOMAP=all
-export PATH="$root/stubs/browser:$PATH"
+export PATH="$root/stubs/browser:$PATH" INSTALL_LOG="${INSTALL_LOG:-$root/stubs/web/installed.txt}"
 cd "$root/$dir"
 mono "$exe" "$@"

@@ -1,10 +1,13 @@
 #!/usr/bin/env python3
 """Stand-in for the web servers the programs call: the quote feeds (Yahoo CSV for the marquee and for
-StockTickerApp, MSN XML for StockTickerApp) and the marquee's sponsor feed. It listens on 127.0.0.1
-as a plain HTTP proxy (the programs reach it through http_proxy), answers only those requests from
-quotes.csv beside it, refuses every other one with 502 and never forwards anything.
+StockTickerApp, MSN XML for StockTickerApp), the marquee's sponsor feed, and StockTickerApp's update
+file, update download and bug-report address. It listens on 127.0.0.1 as a plain HTTP proxy (the
+programs reach it through http_proxy), answers only those requests, from quotes.csv and updates.csv
+beside it, refuses every other one with 502 and never forwards anything.
 Prices move by a small random step on every answer; change and percent change follow from the price
-in quotes.csv. Usage: webstub.py [port] (default 8089)."""
+in quotes.csv. The update download is bin/<download> (built by build.sh). A bug report's query is
+appended to $BUG_REPORT_LOG (default: bug-reports.txt beside this file).
+Usage: webstub.py [port] (default 8089)."""
 import csv, os, random, sys, threading
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import parse_qs, urlsplit
@@ -14,6 +17,9 @@ HERE = os.path.dirname(os.path.abspath(__file__))
 with open(os.path.join(HERE, "quotes.csv"), newline="") as f:
     SYMBOLS = {row["symbol"]: row for row in csv.DictReader(f)}
 PRICES = {symbol: float(row["price"]) for symbol, row in SYMBOLS.items()}
+with open(os.path.join(HERE, "updates.csv"), newline="") as f:
+    UPDATES = list(csv.DictReader(f))
+VENDOR = "www.ticker-vendor.example"
 LOCK = threading.Lock()
 # MSN's exchange prefixes and the Yahoo suffixes the data file uses for the same exchanges.
 MSN_PREFIXES = {"CA:": (".TO", ".V"), "FRA:": (".F",), "LON:": (".L",), "AX:": (".AX",), "MCE:": (".MA",)}
@@ -75,7 +81,7 @@ def msn_reply(symbols):
 
 class Handler(BaseHTTPRequestHandler):
     def reply(self, body, content_type="text/plain"):
-        data = body.encode("utf-8")
+        data = body if isinstance(body, bytes) else body.encode("utf-8")
         self.send_response(200)
         self.send_header("Content-Type", content_type)
         self.send_header("Content-Length", str(len(data)))
@@ -103,6 +109,26 @@ class Handler(BaseHTTPRequestHandler):
         elif where == "feed.example/sstockxml.xml":
             self.reply('<?xml version="1.0" encoding="utf-8"?>\n<SponsorStocks>\n%s</SponsorStocks>\n' % "".join(
                 "  <Symbol>%s</Symbol>\n" % escape(s) for s, row in SYMBOLS.items() if row["sponsored"] == "yes"), "text/xml")
+        elif where == VENDOR + "/updates.xml":
+            self.reply("<UpdateFiles>\n%s</UpdateFiles>\n" % "".join(
+                '  <UpdateFile ProductName=%s>\n    <ChangesURL>%s</ChangesURL>\n    <ProductVersion>%s</ProductVersion>\n'
+                '    <DownloadURL>http://%s/downloads/%s</DownloadURL>\n  </UpdateFile>\n'
+                % (quoteattr(u["product"]), escape(u["changes"]), escape(u["version"]), VENDOR, escape(u["download"]))
+                for u in UPDATES), "text/xml")
+        elif url.netloc == VENDOR and url.path.startswith("/downloads/") and \
+                url.path[len("/downloads/"):] in [u["download"] for u in UPDATES]:
+            with open(os.path.join(HERE, "bin", url.path[len("/downloads/"):]), "rb") as f:
+                self.reply(f.read(), "application/octet-stream")
+        else:
+            self.send_error(502, "Not served by the web stand-in")
+
+    def do_POST(self):
+        url = urlsplit(self.path)
+        self.rfile.read(int(self.headers.get("Content-Length") or 0))
+        if url.netloc == VENDOR and url.path.rstrip("/") == "/bugreport":
+            with open(os.environ.get("BUG_REPORT_LOG", os.path.join(HERE, "bug-reports.txt")), "a") as f:
+                f.write(" ".join("%s=%s" % (k, v[0]) for k, v in parse_qs(url.query).items()) + "\n")
+            self.reply("Thank you! Your bug report has been received.")
         else:
             self.send_error(502, "Not served by the web stand-in")
 
