@@ -84,6 +84,7 @@ namespace StockTicker.UI
         {
             string name = this.GetValidTabName();
             PortfolioManagementTab newTab = new PortfolioManagementTab(name, new List<Stock>());
+            newTab.DeletableCountChanged += new PortfolioManagementTab.DeletableCountChangedHandler(tab_OnDeletableCountChanged);
             newTab.ParentForm = this;
 
             this.customTabControl.AddTab(newTab, true);
