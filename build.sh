@@ -5,6 +5,7 @@ set -euo pipefail
 cd "$(dirname "$0")"
 mkdir -p stubs/winapi/bin
 gcc -shared -fPIC -o stubs/winapi/bin/libwinapi.so stubs/winapi/winapi.c -ldl
-mkdir -p stubs/web/bin
+mkdir -p stubs/browser/bin stubs/web/bin
+gcc -shared -fPIC -o stubs/browser/bin/libopenurl.so stubs/browser/openurl.c -ldl
 mcs -nologo -out:stubs/web/bin/StockTickerSetup.exe stubs/web/StockTickerSetup.cs
 dotnet build StockTicker.slnx -nologo -v quiet "$@"

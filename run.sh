@@ -25,4 +25,4 @@ export http_proxy="http://127.0.0.1:$port/" no_proxy=
 export LD_LIBRARY_PATH="$root/stubs/winapi/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" MONO_IOMAP=all
 export PATH="$root/stubs/browser:$PATH" INSTALL_LOG="${INSTALL_LOG:-$root/stubs/web/installed.txt}"
 cd "$root/$dir"
-mono "$exe" "$@"
+LD_PRELOAD="$root/stubs/browser/bin/libopenurl.so${LD_PRELOAD:+:$LD_PRELOAD}" mono "$exe" "$@"
