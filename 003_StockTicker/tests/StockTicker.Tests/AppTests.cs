@@ -54,6 +54,32 @@ public class AppTests
     }
 
     [Fact]
+    public void SessionEndSavesWindowVisibilityAndSettings()
+    {
+        string file = TestSetup.NewFileName();
+        var settings = new Settings(file);
+        using (var proxy = new TestProxy(request => string.Empty))
+        {
+            ComponentManager components = TestSetup.CreateComponents(settings, proxy);
+            components.Create<TickerWindowController>(settings, components).Visible = true;
+            components.Create<PortfolioViewController>(settings, components);
+            Type program = typeof(ArgumentHandler).Assembly.GetType("StockTickerApp.Program");
+            var flags = System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static;
+            program.GetField("settings", flags).SetValue(null, settings);
+            program.GetField("componentManager", flags).SetValue(null, components);
+            program.GetField("settingsListener", flags).SetValue(null, new SettingsListener(settings));
+
+            program.GetMethod("SystemEvents_SessionEnding", flags).Invoke(null, new object[] { null, null });
+        }
+
+        var saved = new Settings(file);
+        Assert.True(saved.LoadFromFile());
+        Assert.True(saved.Get<bool>("TickerWindow:Visible"));
+        Assert.False(saved.Get<bool>("PortfolioView:Visible"));
+        Assert.Equal((int)QuoteRetriever.QuoteSource.Yahoo, saved.Get<int>(QuoteRetriever.QuoteSourceSetting));
+    }
+
+    [Fact]
     public void BugReportsArePostedAndFailuresNoticed()
     {
         TestSetup.LoadProductInfo();
