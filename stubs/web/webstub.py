@@ -5,10 +5,10 @@ file, update download and bug-report address. It listens on 127.0.0.1 as a plain
 programs reach it through http_proxy), answers only those requests, from quotes.csv and updates.csv
 beside it, refuses every other one with 502 and never forwards anything.
 Prices move by a small random step on every answer; change and percent change follow from the price
-in quotes.csv. The update download is bin/<download> (built by build.sh). A bug report's query is
+in quotes.csv. The update download is bin/<download> (built by build.sh), sent slowly. A bug report's query is
 appended to $BUG_REPORT_LOG (default: bug-reports.txt beside this file).
 Usage: webstub.py [port] (default 8089)."""
-import csv, os, random, sys, threading
+import csv, os, random, sys, threading, time
 from http.server import BaseHTTPRequestHandler, ThreadingHTTPServer
 from urllib.parse import parse_qs, urlsplit
 from xml.sax.saxutils import escape, quoteattr
@@ -118,7 +118,17 @@ class Handler(BaseHTTPRequestHandler):
         elif url.netloc == VENDOR and url.path.startswith("/downloads/") and \
                 url.path[len("/downloads/"):] in [u["download"] for u in UPDATES]:
             with open(os.path.join(HERE, "bin", url.path[len("/downloads/"):]), "rb") as f:
-                self.reply(f.read(), "application/octet-stream")
+                data = f.read()
+            # Sent in 20 parts over about 3 seconds, as a download that takes a while.
+            self.send_response(200)
+            self.send_header("Content-Type", "application/octet-stream")
+            self.send_header("Content-Length", str(len(data)))
+            self.end_headers()
+            part = len(data) // 20 + 1
+            for start in range(0, len(data), part):
+                self.wfile.write(data[start:start + part])
+                self.wfile.flush()
+                time.sleep(0.15)
         else:
             self.send_error(502, "Not served by the web stand-in")
 
