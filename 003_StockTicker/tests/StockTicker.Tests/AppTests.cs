@@ -85,7 +85,7 @@ public class AppTests
         TestSetup.LoadProductInfo();
         using (var proxy = new TestProxy(request => "Thanks"))
         {
-            WebRequest.DefaultWebProxy = new WebProxy("http://127.0.0.1:" + proxy.Port + "/");
+            proxy.Use();
             var notifier = new Notifier();
             string notice = null;
             notifier.Notify += (sender, e) => notice = e.Message;

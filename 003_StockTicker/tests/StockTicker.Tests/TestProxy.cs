@@ -46,6 +46,14 @@ internal sealed class TestProxy : IDisposable
         get { return ((IPEndPoint)listener.LocalEndpoint).Port; }
     }
 
+    /// <summary>
+    /// Makes web requests go through this proxy, as http_proxy does for the programs.
+    /// </summary>
+    public void Use()
+    {
+        WebRequest.DefaultWebProxy = new WebProxy("http://127.0.0.1:" + Port + "/");
+    }
+
     public void Dispose()
     {
         listener.Stop();

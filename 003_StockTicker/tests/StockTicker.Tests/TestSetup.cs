@@ -44,7 +44,7 @@ internal static class TestSetup
     /// </summary>
     public static ComponentManager CreateComponents(Settings settings, TestProxy proxy, params Stock[] stocks)
     {
-        WebRequest.DefaultWebProxy = new WebProxy("http://127.0.0.1:" + proxy.Port + "/");
+        proxy.Use();
         settings.Set(QuoteRetriever.QuoteSourceSetting, (int)QuoteRetriever.QuoteSource.Yahoo);
         settings.Set(QuoteRetriever.RefreshEveryNumberSetting, 1);
         settings.Set(QuoteRetriever.RefreshEveryPeriodSetting, (int)QuoteRetriever.Periods.Seconds);

@@ -38,7 +38,7 @@ public class UpdateTests
         string reply = UpdateFile("StockTicker", "1.1.0.0", download);
         using (var proxy = new TestProxy(request => reply))
         {
-            WebRequest.DefaultWebProxy = new WebProxy("http://127.0.0.1:" + proxy.Port + "/");
+            proxy.Use();
             var manager = new UpdateManager(settings, new Notifier());
 
             UpdateManager.CheckForUpdatesEventArgs newer = Check(manager);
@@ -69,7 +69,7 @@ public class UpdateTests
     {
         Settings settings = TestSetup.NewSettings();
         var proxy = new TestProxy(request => string.Empty);
-        WebRequest.DefaultWebProxy = new WebProxy("http://127.0.0.1:" + proxy.Port + "/");
+        proxy.Use();
         proxy.Dispose();
         var notifier = new Notifier();
         string notice = null;
@@ -86,7 +86,7 @@ public class UpdateTests
         string download = "Setup-" + Guid.NewGuid().ToString("N") + ".exe";
         using (var proxy = new TestProxy(request => UpdateFile("StockTicker", "1.1.0.0", download)))
         {
-            WebRequest.DefaultWebProxy = new WebProxy("http://127.0.0.1:" + proxy.Port + "/");
+            proxy.Use();
             var manager = new UpdateManager(settings, new Notifier());
             Check(manager);
             manager.InstallUpdate();
