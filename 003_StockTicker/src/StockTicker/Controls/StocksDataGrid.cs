@@ -1,3 +1,5 @@
+using System.Windows.Forms;
+
 namespace StockTicker.Controls
 {
     /// <summary>
@@ -5,5 +7,44 @@ namespace StockTicker.Controls
     /// </summary>
     public class StocksDataGrid : CustomDataGridView
     {
+        /// <summary>
+        /// True while a key the user pressed is handled.
+        /// </summary>
+        private bool keyPressed;
+
+        protected override bool ProcessKeyEventArgs(ref Message m)
+        {
+            keyPressed = true;
+            try
+            {
+                return base.ProcessKeyEventArgs(ref m);
+            }
+            finally
+            {
+                keyPressed = false;
+            }
+        }
+
+        /// <summary>
+        /// Mono turns the new row into a stock whenever an edit in it ends, even one it began itself
+        /// on setting the current cell or on a click, so an untouched new row became a blank stock;
+        /// there only a typed key begins an edit.
+        /// </summary>
+        protected override void OnCellBeginEdit(DataGridViewCellCancelEventArgs e)
+        {
+            e.Cancel = e.RowIndex == NewRowIndex && !keyPressed;
+            base.OnCellBeginEdit(e);
+        }
+
+        /// <summary>
+        /// Mono commits an emptied cell as "" where .NET gives the cell's null value, so a cell left
+        /// empty reads as nothing entered.
+        /// </summary>
+        protected override void OnCellEndEdit(DataGridViewCellEventArgs e)
+        {
+            if (string.Empty.Equals(this[e.ColumnIndex, e.RowIndex].Value))
+                this[e.ColumnIndex, e.RowIndex].Value = null;
+            base.OnCellEndEdit(e);
+        }
     }
 }
