@@ -63,6 +63,8 @@ public class WindowAndOptionsTests
             box.Text = bad;
             Assert.False(tab.CanSave());
             Assert.NotNull(tab.ErrorForm);
+            // No frame takes the room that the form was sized to for its text.
+            Assert.Equal(tab.ErrorForm.Size, tab.ErrorForm.ClientSize);
             tab.HideErrorForm();
             box.Text = good;
             Assert.True(tab.CanSave());

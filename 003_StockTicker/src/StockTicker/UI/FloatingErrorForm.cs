@@ -96,6 +96,9 @@ namespace StockTicker.UI
 				CreateParams rv = base.CreateParams;
 				// OR-ing keeps every base style and adds one extended style bit on top.
 				rv.ExStyle |= 0x08000000;
+				// The dialog frame style that ShowIcon = false adds is taken off again: Mono draws a
+				// frame for it even on a borderless form, which left the text no room.
+				rv.ExStyle &= ~0x00000001;
 				return rv;
 			}
 		}
