@@ -1,4 +1,8 @@
 using System;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using StockTicker.Controls;
 using StockTicker.Components.Notification;
 using StockTicker.Components.Portfolios;
 using StockTicker.Components.QuoteRetriever;
@@ -67,5 +71,49 @@ public class SettingsAndPortfolioTests
         Assert.Equal(new object[] { "MSFT", Exchange.NASDAQ, 10, 25.5, 9.99, "core" },
                      new object[] { msft.Symbol, msft.Exchange, msft.NumberOfShares, msft.PurchasePrice, msft.Commision, msft.Note });
         Assert.Equal(Exchange.TSX, loaded.GetAt(1).Stocks[0].Exchange);
+    }
+
+    [Fact]
+    public void PortfolioManagementWindowSavesANewTabAndAnEmptiedCellOnOk()
+    {
+        Settings settings = TestSetup.NewSettings();
+        PortfolioManager manager = new PortfolioManager(settings, new Notifier());
+        manager.GetActive().Stocks.Add(new Stock("MSFT", Exchange.TSX, 10, 25.5, 0, ""));
+        using (var controller = new PortfolioManagementWindowController(manager, settings))
+        {
+            controller.Visible = true;
+            var window = (Form)typeof(WindowController<PortfolioManagementWindow>).GetProperty("window", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(controller);
+            Application.DoEvents();
+
+            // The stock's shares are emptied in the grid, as a user does.
+            StocksDataGrid grid = FindAll<StocksDataGrid>(window).First();
+            grid.CurrentCell = grid[2, 0];
+            Assert.True(grid.IsCurrentCellInEditMode);
+            grid.EditingControl.Text = "";
+            Assert.True(grid.EndEdit());
+            Press(window, "NewButton");
+            Application.DoEvents();
+            Press(window, "OKButton");
+        }
+        Assert.Equal(new[] { "My First Portfolio", "Portfolio" }, Enumerable.Range(0, manager.GetCount()).Select(i => manager.GetAt(i).Name));
+        Stock msft = manager.GetAt(0).Stocks.Single();
+        Assert.Equal(new object[] { "MSFT", Exchange.TSX, 0 }, new object[] { msft.Symbol, msft.Exchange, msft.NumberOfShares });
+        Assert.Empty(manager.GetAt(1).Stocks);
+    }
+
+    private static void Press(Form window, string buttonName)
+    {
+        ((Button)window.GetType().GetField(buttonName, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(window)).PerformClick();
+    }
+
+    private static System.Collections.Generic.IEnumerable<T> FindAll<T>(Control parent) where T : Control
+    {
+        foreach (Control child in parent.Controls)
+        {
+            if (child is T)
+                yield return (T)child;
+            foreach (T found in FindAll<T>(child))
+                yield return found;
+        }
     }
 }

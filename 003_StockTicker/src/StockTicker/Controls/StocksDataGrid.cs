@@ -28,11 +28,16 @@ namespace StockTicker.Controls
         /// <summary>
         /// Mono turns the new row into a stock whenever an edit in it ends, even one it began itself
         /// on setting the current cell or on a click, so an untouched new row became a blank stock;
-        /// there only a typed key begins an edit.
+        /// there only a typed key begins an edit. Mono also reads the edited text back as the type
+        /// of the cell's value, so a loaded number could not be emptied or mistyped: the cell holds
+        /// the text it shows while it is edited.
         /// </summary>
         protected override void OnCellBeginEdit(DataGridViewCellCancelEventArgs e)
         {
             e.Cancel = e.RowIndex == NewRowIndex && !keyPressed;
+            DataGridViewCell cell = this[e.ColumnIndex, e.RowIndex];
+            if (!e.Cancel && cell.Value != null)
+                cell.Value = cell.FormattedValue;
             base.OnCellBeginEdit(e);
         }
 
