@@ -10,6 +10,7 @@ root=$(pwd)
 export LD_LIBRARY_PATH="$root/stubs/winapi/bin${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}" MONO_IOMAP=all
 runner="$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 # The tests write settings and the Run value into Mono's registry under $HOME: a fresh one each run.
+# Web pages and documents that they open reach the browser stand-in, as in run.sh.
 export HOME="$(mktemp -d)" BROWSER_LOG="$(mktemp)" PATH="$root/stubs/browser:$PATH"
-mono "$runner" \
+LD_PRELOAD="$root/stubs/browser/bin/libopenurl.so" mono "$runner" \
   */tests/*/bin/Debug/net48/*.Tests.dll -noshadow

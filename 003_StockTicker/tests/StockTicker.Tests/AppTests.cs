@@ -1,7 +1,11 @@
 using System;
 using System.Diagnostics;
+using System.Drawing;
 using System.IO;
+using System.Linq;
 using System.Net;
+using System.Reflection;
+using System.Windows.Forms;
 using StockTicker;
 using StockTicker.Components;
 using StockTicker.Components.BugReporter;
@@ -120,5 +124,96 @@ public class AppTests
             TestSetup.PumpUntil(() => proxy.Requests.Count > 0, 10);
             Assert.Equal("GET http://download.finance.yahoo.com/d/quotes.csv?s=A,B,C,D,E, HTTP/1.1", proxy.Requests[0]);
         }
+    }
+
+    [Fact]
+    public void PortfolioViewListsQuotesOpensTheStocksWindowAndAQuotePage()
+    {
+        Settings settings = TestSetup.NewSettings();
+        using (var proxy = new TestProxy(request => "\"Microsoft Corporation\",\"MSFT\",415.25,21034500,+2.75,\"+0.67%\"\n"))
+        using (ComponentManager components = TestSetup.CreateComponents(settings, proxy, new Stock("MSFT", Exchange.NASDAQ)))
+        {
+            PortfolioViewController portfolioView = components.Create<PortfolioViewController>(settings, components);
+            components.Create<StocksWindowController>(settings, components);
+            portfolioView.Visible = true;
+            PortfolioView window = WindowOf(portfolioView);
+            DataGridView grid = (DataGridView)Member(window, "grid");
+            components.Get<QuoteRetriever>().Start();
+            TestSetup.PumpUntil(() => grid.Rows.Count > 0, 20);
+            Assert.Contains(grid.Rows[0].Cells.Cast<DataGridViewCell>(), cell => "415.25".Equals(cell.FormattedValue));
+
+            ((Button)Member(window, "stocksButton")).PerformClick();
+            Assert.True(components.Get<StocksWindowController>().Visible);
+
+            Rectangle cell0 = grid.GetCellDisplayRectangle(0, 0, false);
+            Cursor.Position = grid.PointToScreen(new Point(cell0.X + 2, cell0.Y + 2));
+            grid.Rows[0].Selected = true;
+            Invoke(window, "grid_DoubleClick");
+            TestSetup.PumpUntil(() => File.ReadAllText(Environment.GetEnvironmentVariable("BROWSER_LOG")).Contains("MSFT"), 10);
+            Assert.Contains("MSFT", File.ReadAllText(Environment.GetEnvironmentVariable("BROWSER_LOG")));
+        }
+    }
+
+    [Fact]
+    public void AboutWindowNamesTheProductAndOpensACopyOfTheLog()
+    {
+        Settings settings = TestSetup.NewSettings();
+        string log = Path.Combine(Storage.GetStoragePath(), Logging.LogFileName);
+        File.WriteAllText(log, "about test");
+        using (var about = new AboutWindowController(settings, new ComponentManager(settings)))
+        {
+            about.Visible = true;
+            AboutWindow window = WindowOf(about);
+            Assert.Equal(new[] { ProductInfo.GetName(), "Version " + ProductInfo.GetVersion(), "Copyright " + ProductInfo.GetCompany(), "Evaluation version, 5" },
+                         new[] { "lblProductName", "lblVersion", "lblCompanyName", "lblEvalMessage" }.Select(name => ((Label)Member(window, name)).Text));
+
+            string copy = Path.Combine(Path.GetTempPath(), Logging.LogFileName);
+            File.Delete(copy);
+            Invoke(window, "lnkViewLogFile_LinkClicked", null, null);
+            Assert.Contains("about test", File.ReadAllText(copy));
+            TestSetup.PumpUntil(() => File.ReadAllText(Environment.GetEnvironmentVariable("BROWSER_LOG")).Contains(copy), 10);
+            Assert.Contains(copy, File.ReadAllText(Environment.GetEnvironmentVariable("BROWSER_LOG")));
+        }
+        File.Delete(log);
+    }
+
+    [Fact]
+    public void TrayMenuHasAnItemPerCommandAndDoubleClickShowsTheTicker()
+    {
+        Settings settings = TestSetup.NewSettings();
+        using (var proxy = new TestProxy(request => string.Empty))
+        using (ComponentManager components = TestSetup.CreateComponents(settings, proxy))
+        {
+            IPCCommandManager.ComponentManager = components;
+            TickerWindowController ticker = components.Create<TickerWindowController>(settings, components);
+            PortfolioViewController portfolioView = components.Create<PortfolioViewController>(settings, components);
+            SystemTrayIcon tray = components.Create<SystemTrayIcon>(settings, components);
+            MenuItem[] items = ((ContextMenu)Member(tray, "_contextMenu")).MenuItems.Cast<MenuItem>().ToArray();
+            Assert.Equal(IPCCommandManager.Commands.Values.Select(command => command.Description), items.Select(item => item.Text));
+
+            items.Single(item => (string)item.Tag == "/togglePortfolio").PerformClick();
+            TestSetup.PumpUntil(() => portfolioView.Visible, 10);
+            Assert.True(portfolioView.Visible);
+            Assert.False(ticker.Visible);
+            Invoke(tray, "_HandleDoubleClick", null, EventArgs.Empty);
+            Assert.True(ticker.Visible);
+        }
+    }
+
+    private const BindingFlags Private = BindingFlags.NonPublic | BindingFlags.Instance;
+
+    private static T WindowOf<T>(WindowController<T> controller) where T : Form
+    {
+        return (T)typeof(WindowController<T>).GetProperty("window", Private).GetValue(controller);
+    }
+
+    private static object Member(object owner, string name)
+    {
+        return owner.GetType().GetField(name, Private).GetValue(owner);
+    }
+
+    private static void Invoke(object owner, string name, params object[] arguments)
+    {
+        owner.GetType().GetMethod(name, Private).Invoke(owner, arguments.Length == 0 ? new object[] { null, EventArgs.Empty } : arguments);
     }
 }

@@ -17,6 +17,8 @@ public class SettingsAndPortfolioTests
     {
         string file = TestSetup.NewFileName();
         Settings settings = new Settings(file);
+        Assert.True(settings.LoadFromFile());
+        Assert.True(settings.FirstRun);
         settings.Set("Window:Left", 120);
         settings.Set("Window:Visible", true);
         settings.Set(TickerWindow.QuoteFormatSetting, "$symbol$price");
