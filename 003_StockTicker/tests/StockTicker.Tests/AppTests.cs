@@ -136,21 +136,21 @@ public class AppTests
             PortfolioViewController portfolioView = components.Create<PortfolioViewController>(settings, components);
             components.Create<StocksWindowController>(settings, components);
             portfolioView.Visible = true;
-            PortfolioView window = WindowOf(portfolioView);
-            DataGridView grid = (DataGridView)Member(window, "grid");
+            PortfolioView window = TestSetup.WindowOf(portfolioView);
+            DataGridView grid = (DataGridView)TestSetup.Member(window, "grid");
             components.Get<QuoteRetriever>().Start();
             TestSetup.PumpUntil(() => grid.Rows.Count > 0, 20);
             Assert.Contains(grid.Rows[0].Cells.Cast<DataGridViewCell>(), cell => "415.25".Equals(cell.FormattedValue));
 
-            ((Button)Member(window, "stocksButton")).PerformClick();
+            ((Button)TestSetup.Member(window, "stocksButton")).PerformClick();
             Assert.True(components.Get<StocksWindowController>().Visible);
 
             Rectangle cell0 = grid.GetCellDisplayRectangle(0, 0, false);
             Cursor.Position = grid.PointToScreen(new Point(cell0.X + 2, cell0.Y + 2));
             grid.Rows[0].Selected = true;
             Invoke(window, "grid_DoubleClick");
-            TestSetup.PumpUntil(() => File.ReadAllText(Environment.GetEnvironmentVariable("BROWSER_LOG")).Contains("MSFT"), 10);
-            Assert.Contains("MSFT", File.ReadAllText(Environment.GetEnvironmentVariable("BROWSER_LOG")));
+            TestSetup.PumpUntil(() => OpenedInBrowser().Contains("MSFT"), 10);
+            Assert.Contains("MSFT", OpenedInBrowser());
         }
     }
 
@@ -163,16 +163,16 @@ public class AppTests
         using (var about = new AboutWindowController(settings, new ComponentManager(settings)))
         {
             about.Visible = true;
-            AboutWindow window = WindowOf(about);
+            AboutWindow window = TestSetup.WindowOf(about);
             Assert.Equal(new[] { ProductInfo.GetName(), "Version " + ProductInfo.GetVersion(), "Copyright " + ProductInfo.GetCompany(), "Evaluation version, 5" },
-                         new[] { "lblProductName", "lblVersion", "lblCompanyName", "lblEvalMessage" }.Select(name => ((Label)Member(window, name)).Text));
+                         new[] { "lblProductName", "lblVersion", "lblCompanyName", "lblEvalMessage" }.Select(name => ((Label)TestSetup.Member(window, name)).Text));
 
             string copy = Path.Combine(Path.GetTempPath(), Logging.LogFileName);
             File.Delete(copy);
             Invoke(window, "lnkViewLogFile_LinkClicked", null, null);
             Assert.Contains("about test", File.ReadAllText(copy));
-            TestSetup.PumpUntil(() => File.ReadAllText(Environment.GetEnvironmentVariable("BROWSER_LOG")).Contains(copy), 10);
-            Assert.Contains(copy, File.ReadAllText(Environment.GetEnvironmentVariable("BROWSER_LOG")));
+            TestSetup.PumpUntil(() => OpenedInBrowser().Contains(copy), 10);
+            Assert.Contains(copy, OpenedInBrowser());
         }
         File.Delete(log);
     }
@@ -188,7 +188,7 @@ public class AppTests
             TickerWindowController ticker = components.Create<TickerWindowController>(settings, components);
             PortfolioViewController portfolioView = components.Create<PortfolioViewController>(settings, components);
             SystemTrayIcon tray = components.Create<SystemTrayIcon>(settings, components);
-            MenuItem[] items = ((ContextMenu)Member(tray, "_contextMenu")).MenuItems.Cast<MenuItem>().ToArray();
+            MenuItem[] items = ((ContextMenu)TestSetup.Member(tray, "_contextMenu")).MenuItems.Cast<MenuItem>().ToArray();
             Assert.Equal(IPCCommandManager.Commands.Values.Select(command => command.Description), items.Select(item => item.Text));
 
             items.Single(item => (string)item.Tag == "/togglePortfolio").PerformClick();
@@ -200,20 +200,16 @@ public class AppTests
         }
     }
 
-    private const BindingFlags Private = BindingFlags.NonPublic | BindingFlags.Instance;
-
-    private static T WindowOf<T>(WindowController<T> controller) where T : Form
-    {
-        return (T)typeof(WindowController<T>).GetProperty("window", Private).GetValue(controller);
-    }
-
-    private static object Member(object owner, string name)
-    {
-        return owner.GetType().GetField(name, Private).GetValue(owner);
-    }
-
     private static void Invoke(object owner, string name, params object[] arguments)
     {
-        owner.GetType().GetMethod(name, Private).Invoke(owner, arguments.Length == 0 ? new object[] { null, EventArgs.Empty } : arguments);
+        owner.GetType().GetMethod(name, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(owner, arguments.Length == 0 ? new object[] { null, EventArgs.Empty } : arguments);
+    }
+
+    /// <summary>
+    /// What the browser stand-in was asked to open so far.
+    /// </summary>
+    private static string OpenedInBrowser()
+    {
+        return File.ReadAllText(Environment.GetEnvironmentVariable("BROWSER_LOG"));
     }
 }

@@ -1,6 +1,5 @@
 using System;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using StockTicker.Controls;
 using StockTicker.Components.Notification;
@@ -84,7 +83,7 @@ public class SettingsAndPortfolioTests
         using (var controller = new PortfolioManagementWindowController(manager, settings))
         {
             controller.Visible = true;
-            var window = (Form)typeof(WindowController<PortfolioManagementWindow>).GetProperty("window", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(controller);
+            PortfolioManagementWindow window = TestSetup.WindowOf(controller);
             Application.DoEvents();
 
             // The stock's shares are emptied in the grid, as a user does.
@@ -105,7 +104,7 @@ public class SettingsAndPortfolioTests
 
     private static void Press(Form window, string buttonName)
     {
-        ((Button)window.GetType().GetField(buttonName, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(window)).PerformClick();
+        ((Button)TestSetup.Member(window, buttonName)).PerformClick();
     }
 
     private static System.Collections.Generic.IEnumerable<T> FindAll<T>(Control parent) where T : Control

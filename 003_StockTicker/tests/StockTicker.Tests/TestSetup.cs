@@ -1,12 +1,14 @@
 using System;
 using System.IO;
 using System.Net;
+using System.Reflection;
 using System.Threading;
 using System.Windows.Forms;
 using StockTicker.Components;
 using StockTicker.Components.Notification;
 using StockTicker.Components.Portfolios;
 using StockTicker.Components.QuoteRetriever;
+using StockTicker.UI;
 using StockTicker.Utility;
 
 // The tests share the web proxy setting and make windows: one at a time.
@@ -66,5 +68,23 @@ internal static class TestSetup
             Application.DoEvents();
             Thread.Sleep(20);
         }
+    }
+
+    private const BindingFlags Private = BindingFlags.NonPublic | BindingFlags.Instance;
+
+    /// <summary>
+    /// The window a controller owns.
+    /// </summary>
+    public static T WindowOf<T>(WindowController<T> controller) where T : Form
+    {
+        return (T)typeof(WindowController<T>).GetProperty("window", Private).GetValue(controller);
+    }
+
+    /// <summary>
+    /// A private field of a window or component, such as one of its controls.
+    /// </summary>
+    public static object Member(object owner, string name)
+    {
+        return owner.GetType().GetField(name, Private).GetValue(owner);
     }
 }

@@ -9,16 +9,6 @@ using Xunit;
 
 public class TickerTests
 {
-    private sealed class TickerProbe : TickerWindowController
-    {
-        public TickerProbe(Settings settings, ComponentManager components) : base(settings, components) { }
-
-        public TickerWindow Window
-        {
-            get { return window; }
-        }
-    }
-
     [Fact]
     public void TickerShowsTheRetrievedQuotesInTheSavedFormat()
     {
@@ -27,12 +17,13 @@ public class TickerTests
         using (var proxy = new TestProxy(request =>
             "\"Microsoft Corporation\",\"MSFT\",415.25,21034500,+2.75,\"+0.67%\"\n\"XYZ\",\"XYZ\",0.00,N/A,N/A,\"N/A\"\n"))
         using (ComponentManager components = TestSetup.CreateComponents(settings, proxy, new Stock("MSFT", Exchange.NASDAQ), new Stock("XYZ", Exchange.NASDAQ)))
-        using (var ticker = new TickerProbe(settings, components))
+        using (var ticker = new TickerWindowController(settings, components))
         {
+            TickerWindow window = TestSetup.WindowOf(ticker);
             components.Get<QuoteRetriever>().Start();
-            TestSetup.PumpUntil(() => ticker.Window.Items.Count > 0, 20);
+            TestSetup.PumpUntil(() => window.Items.Count > 0, 20);
 
-            List<TickerSymbol> items = ticker.Window.Items;
+            List<TickerSymbol> items = window.Items;
             Assert.Equal(new[] { "MSFT", "415.25", "", "BAD SYMBOL: XYZ on NASDAQ" }, items.ConvertAll(i => i.Text).ToArray());
             Assert.Equal(new[] { TickType.NoChange, TickType.NoChange, TickType.Up, TickType.Error }, items.ConvertAll(i => i.TickType).ToArray());
         }
@@ -57,9 +48,9 @@ public class TickerTests
         Settings settings = TestSetup.NewSettings();
         using (var proxy = new TestProxy(request => string.Empty))
         using (ComponentManager components = TestSetup.CreateComponents(settings, proxy))
-        using (var ticker = new TickerProbe(settings, components))
+        using (var ticker = new TickerWindowController(settings, components))
         {
-            TickerWindow window = ticker.Window;
+            TickerWindow window = TestSetup.WindowOf(ticker);
             settings.Set(TickerWindow.ForegroundColorSetting, Color.Cyan.ToArgb());
             settings.Set(TickerWindow.ErrorColorSetting, Color.Orange.ToArgb());
             settings.Set(TickerWindow.OpacitySetting, 50);

@@ -59,7 +59,7 @@ public class WindowAndOptionsTests
         {
             form.Controls.Add(tab);
             form.Show();
-            var box = (Control)tab.GetType().GetField(boxName, System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(tab);
+            var box = (Control)TestSetup.Member(tab, boxName);
             box.Text = bad;
             Assert.False(tab.CanSave());
             Assert.NotNull(tab.ErrorForm);

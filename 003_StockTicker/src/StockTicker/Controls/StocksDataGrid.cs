@@ -47,8 +47,9 @@ namespace StockTicker.Controls
         /// </summary>
         protected override void OnCellEndEdit(DataGridViewCellEventArgs e)
         {
-            if (string.Empty.Equals(this[e.ColumnIndex, e.RowIndex].Value))
-                this[e.ColumnIndex, e.RowIndex].Value = null;
+            DataGridViewCell cell = this[e.ColumnIndex, e.RowIndex];
+            if (string.Empty.Equals(cell.Value))
+                cell.Value = null;
             base.OnCellEndEdit(e);
         }
     }
