@@ -130,8 +130,8 @@ public class AppTests
     public void PortfolioViewListsQuotesOpensTheStocksWindowAndAQuotePage()
     {
         Settings settings = TestSetup.NewSettings();
-        using (var proxy = new TestProxy(request => "\"Microsoft Corporation\",\"MSFT\",415.25,21034500,+2.75,\"+0.67%\"\n"))
-        using (ComponentManager components = TestSetup.CreateComponents(settings, proxy, new Stock("MSFT", Exchange.NASDAQ)))
+        using (var proxy = new TestProxy(request => "\"Microsoft Corporation\",\"MSFT\",415.25,21034500,+2.75,\"+0.67%\"\n\"XYZ\",\"XYZ\",0.00,N/A,N/A,\"N/A\"\n"))
+        using (ComponentManager components = TestSetup.CreateComponents(settings, proxy, new Stock("MSFT", Exchange.NASDAQ), new Stock("XYZ", Exchange.NASDAQ)))
         {
             PortfolioViewController portfolioView = components.Create<PortfolioViewController>(settings, components);
             components.Create<StocksWindowController>(settings, components);
@@ -139,8 +139,9 @@ public class AppTests
             PortfolioView window = TestSetup.WindowOf(portfolioView);
             DataGridView grid = (DataGridView)TestSetup.Member(window, "grid");
             components.Get<QuoteRetriever>().Start();
-            TestSetup.PumpUntil(() => grid.Rows.Count > 0, 20);
+            TestSetup.PumpUntil(() => grid.Rows.Count > 1, 20);
             Assert.Contains(grid.Rows[0].Cells.Cast<DataGridViewCell>(), cell => "415.25".Equals(cell.FormattedValue));
+            Assert.Contains(grid.Rows[1].Cells.Cast<DataGridViewCell>(), cell => "XYZ is not a valid symbol".Equals(cell.Value));
 
             ((Button)TestSetup.Member(window, "stocksButton")).PerformClick();
             Assert.True(components.Get<StocksWindowController>().Visible);

@@ -3,8 +3,10 @@ using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Net;
+using StockTicker.Components;
 using StockTicker.Components.Notification;
 using StockTicker.Components.Updater;
+using StockTicker.UI;
 using StockTicker.Utility;
 using Xunit;
 
@@ -77,6 +79,25 @@ public class UpdateTests
 
         Assert.Equal(CheckForUpdatesResult.Error, Check(new UpdateManager(settings, notifier)).Result);
         Assert.StartsWith("Error occurred when checking for updates", notice);
+    }
+
+    [Fact]
+    public void AFailedCheckTakesBackTheOfferedDownload()
+    {
+        Settings settings = TestSetup.NewSettings();
+        var components = new ComponentManager(settings);
+        var proxy = new TestProxy(request => UpdateFile("StockTicker", "1.1.0.0", "Setup.exe"));
+        proxy.Use();
+        var manager = components.Create<UpdateManager>(settings, new Notifier());
+        using (var updateWindow = new UpdateWindowController(settings, components))
+        {
+            UpdateWindow window = TestSetup.WindowOf(updateWindow);
+            Check(manager);
+            Assert.True(window.DownloadButton.Visible);
+            proxy.Dispose();
+            Check(manager);
+            Assert.False(window.DownloadButton.Visible);
+        }
     }
 
     [Fact]

@@ -1,5 +1,9 @@
 using System.Drawing;
 using System.Windows.Forms;
+using StockTicker.Components;
+using StockTicker.Components.Notification;
+using StockTicker.Components.Updater;
+using StockTicker.Controls;
 using StockTicker.UI;
 using StockTicker.Utility;
 using Xunit;
@@ -50,7 +54,38 @@ public class WindowAndOptionsTests
     {
         CheckCanSave(new TickerOptionsControl(), "comboBoxFontSize", "abc", "12");
         CheckCanSave(new GeneralOptionsControl(), "times", "0", "7");
-        CheckCanSave(new QuoteRetrievalOptionsControl(), "refreshEverytextBox", "x", "30");
+        CheckCanSave(new QuoteRetrievalOptionsControl(), "refreshEverytextBox", "150", "30");
+    }
+
+    [Fact]
+    public void OptionsOKSavesEachTickerBoxToItsTokenAndALaterCancelDropsTheEdits()
+    {
+        Settings settings = TestSetup.NewSettings();
+        using (var proxy = new TestProxy(request => string.Empty))
+        using (ComponentManager components = TestSetup.CreateComponents(settings, proxy))
+        {
+            components.Create<TickerWindowController>(settings, components);
+            components.Create<PortfolioViewController>(settings, components);
+            components.Create<UpdateManager>(settings, components.Get<Notifier>());
+            new SettingsListener(settings);
+            OptionsWindowController options = components.Create<OptionsWindowController>(settings, components);
+            OptionsWindow window = TestSetup.WindowOf(options);
+            TickerOptionsControl ticker = (TickerOptionsControl)TestSetup.Member(window, "tickerOptions");
+            Control fontSize = (Control)TestSetup.Member(ticker, "comboBoxFontSize");
+
+            options.Visible = true;
+            fontSize.Text = "16";
+            ((CheckBox)TestSetup.Member(ticker, "checkBoxVolume")).Checked = false;
+            ((CustomButton)TestSetup.Member(window, "OKButton")).PerformClick();
+            Assert.Equal(16, settings.Get<int>(TickerWindow.FontSizeSetting));
+            string format = settings.Get<string>(TickerWindow.QuoteFormatSetting);
+            Assert.True(format.Contains(QuoteFormatter.AmountChange) && !format.Contains(QuoteFormatter.Volume), format);
+
+            options.Visible = true;
+            fontSize.Text = "20";
+            ((CustomButton)TestSetup.Member(window, "CancelButton")).PerformClick();
+            Assert.Equal("16", fontSize.Text);
+        }
     }
 
     private static void CheckCanSave(OptionsWindowTab tab, string boxName, string bad, string good)

@@ -178,8 +178,8 @@ namespace StockTicker.UI
             if (!this.oKButtonActivated)
             {
                 this.RevertSettings();
-                this.oKButtonActivated = false;
             }
+            this.oKButtonActivated = false;
 
             base.OnFormClosing(e);
         }

@@ -296,7 +296,7 @@ namespace StockTicker.UI
                         
                         if (quote.Status == QuoteStatus.BadSymbol)
                         {
-                            row.Cells[nameColumn.Index].Value = quote.Exchange + " is not a valid symbol";
+                            row.Cells[nameColumn.Index].Value = quote.Symbol + " is not a valid symbol";
                         }
                         else
                         {

@@ -82,11 +82,11 @@ namespace StockTicker.UI
             }
             this.settings.Set<string>(PortfolioView.FontSetting, defFaceName);
 
+            window.StartPosition = FormStartPosition.Manual;
             // if we have a saved position, move to that
             // that's all that needs to be done, as the components are automatically arranged
             if (HasSavedPosition)
             {
-                window.StartPosition = FormStartPosition.Manual;
                 LoadWindowPosition();
             }
             // otherwise we go in the bottom right corner

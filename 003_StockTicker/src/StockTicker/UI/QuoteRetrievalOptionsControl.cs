@@ -129,7 +129,7 @@ namespace StockTicker.UI
 			// period box.
 			bool success = int.TryParse(this.refreshEverytextBox.Text, out interval);
 
-			if (success == false || interval <= 0)
+			if (success == false || interval < QuoteRetriever.MinRefreshInterval || interval > QuoteRetriever.MaxRefreshInterval)
 			{
 				if (interval < QuoteRetriever.MinRefreshInterval || interval > QuoteRetriever.MaxRefreshInterval)
 				{

@@ -60,8 +60,8 @@ namespace StockTicker.UI {
             // Each box is checked when its token appears anywhere in the format string, so token
             // order does not matter on load.
             checkBoxPrice.Checked = formatString.Contains(Utility.QuoteFormatter.Price);
-            checkBoxChangeAmount.Checked = formatString.Contains(Utility.QuoteFormatter.Volume);
-            checkBoxVolume.Checked = formatString.Contains(Utility.QuoteFormatter.AmountChange);
+            checkBoxChangeAmount.Checked = formatString.Contains(Utility.QuoteFormatter.AmountChange);
+            checkBoxVolume.Checked = formatString.Contains(Utility.QuoteFormatter.Volume);
             checkBoxChangePercentage.Checked = formatString.Contains(Utility.QuoteFormatter.PercentChange);
             checkBoxCompanyName.Checked = formatString.Contains(Utility.QuoteFormatter.CompanyName);
             checkBoxSymbol.Checked = formatString.Contains(Utility.QuoteFormatter.Symbol);
@@ -114,7 +114,7 @@ namespace StockTicker.UI {
             }
 
             if (checkBoxChangeAmount.Checked) {
-                formatString += Utility.QuoteFormatter.Volume;
+                formatString += Utility.QuoteFormatter.AmountChange;
             }
 
             if (checkBoxDirection.Checked) {
@@ -126,7 +126,7 @@ namespace StockTicker.UI {
             }
 
             if (checkBoxVolume.Checked) {
-                formatString += Utility.QuoteFormatter.AmountChange;
+                formatString += Utility.QuoteFormatter.Volume;
             }
 
             if (checkBoxNote.Checked) {

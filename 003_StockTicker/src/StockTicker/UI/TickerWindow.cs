@@ -142,10 +142,13 @@ namespace StockTicker.UI
             float x = offset;
             float y = (ClientSize.Height - Font.Height) / 2f;
             Quote previous = null;
+            bool first = true;
             foreach (TickerSymbol item in items)
             {
-                if (previous != null && item.Quote != previous)
+                // An error item has no quote: it stands alone.
+                if (!first && (item.Quote == null || item.Quote != previous))
                     x += QuoteGap - ItemGap;
+                first = false;
                 previous = item.Quote;
                 string text = TextOf(item);
                 using (Brush brush = new SolidBrush(GetColor(item.TickType)))

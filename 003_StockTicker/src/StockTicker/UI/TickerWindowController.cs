@@ -41,8 +41,10 @@ namespace StockTicker.UI
             settings.SetIfNonexistent(TickerWindow.AntialiasSetting, true);
             ApplySettings(new List<string> {
                 TickerWindow.PausedSetting, TickerWindow.FontSetting, TickerWindow.ScrollSpeedSetting,
-                TickerWindow.AlwaysOnTopSetting, TickerWindow.ForegroundColorSetting, TickerWindow.BackgroundColorSetting,
+                TickerWindow.ForegroundColorSetting, TickerWindow.BackgroundColorSetting,
                 TickerWindow.ErrorColorSetting, TickerWindow.OpacitySetting, TickerWindow.AntialiasSetting });
+            // Under Mono a window manager takes "above" only from a window that is already shown.
+            window.Shown += (sender, e) => AlwaysOnTop = settings.Get<bool>(TickerWindow.AlwaysOnTopSetting);
             this.settings.SettingChanged += settings_SettingChanged;
 
             if (HasSavedPosition)
