@@ -122,20 +122,9 @@ Public Class SponsorStockSymbols
                 Catch ex As Exception
                 End Try
             End If
-            Dim gr As Graphics = Me.CreateGraphics
-            ' Reset before summing, since widths change whenever prices change; Paint uses the
-            ' total to know when the strip has left the screen.
-            m_Stocks.TotSymbLen = 0
-            ' Calclate the length taken to display all the stocks
-            For Each s As Stock In m_Stocks
-                s.StockSymbolLen = gr.MeasureString(s.StockSymbol, fntSymbol).Width
-                s.SymbLen = s.StockSymbolLen
-                s.LastSalePriceLen = gr.MeasureString(s.LastSalePrice, fntLastSalePrice).Width
-                s.SymbLen = s.SymbLen + s.LastSalePriceLen
-                s.NetChangePctLen = gr.MeasureString(s.NetChangePct, fntPercentChg).Width
-                s.SymbLen = s.SymbLen + s.NetChangePctLen
-                m_Stocks.TotSymbLen = m_Stocks.TotSymbLen + s.SymbLen
-            Next
+            ' The UI thread measures, as it paints: libgdiplus' text layout is not safe on two
+            ' threads. The worker does not wait for it, since OnHandleDestroyed waits for the worker.
+            Me.BeginInvoke(New MethodInvoker(AddressOf MeasureStocks))
 
             ' The event is manual-reset, so it must be cleared here or the loop would run again at
             ' once without waiting for the next Set.
@@ -143,6 +132,23 @@ Public Class SponsorStockSymbols
         End While
         ' OnHandleDestroyed blocks on this, so it must be reached whenever the loop exits.
         m_ChkStockStopped.Set()
+    End Sub
+
+    Private Sub MeasureStocks()
+        Dim gr As Graphics = Me.CreateGraphics
+        ' Reset before summing, since widths change whenever prices change; Paint uses the
+        ' total to know when the strip has left the screen.
+        m_Stocks.TotSymbLen = 0
+        ' Calclate the length taken to display all the stocks
+        For Each s As Stock In m_Stocks
+            s.StockSymbolLen = gr.MeasureString(s.StockSymbol, fntSymbol).Width
+            s.SymbLen = s.StockSymbolLen
+            s.LastSalePriceLen = gr.MeasureString(s.LastSalePrice, fntLastSalePrice).Width
+            s.SymbLen = s.SymbLen + s.LastSalePriceLen
+            s.NetChangePctLen = gr.MeasureString(s.NetChangePct, fntPercentChg).Width
+            s.SymbLen = s.SymbLen + s.NetChangePctLen
+            m_Stocks.TotSymbLen = m_Stocks.TotSymbLen + s.SymbLen
+        Next
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick

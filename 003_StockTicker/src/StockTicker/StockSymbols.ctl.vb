@@ -77,7 +77,6 @@ Public Class StockSymbols
         Dim io As System.IO.StreamReader
         Dim URL As String
         Dim stock As Stock
-        Dim graphs As System.Drawing.Graphics
         Dim count As Short
 
         ' WaitAny returns the lowest index among signaled events, so index 0 (m_ChkStock) runs a
@@ -137,23 +136,9 @@ Public Class StockSymbols
                 End Try
             End If
 
-            ' Widths are measured with the same fonts Paint uses. TotSymbLen decides when the
-            ' scroll wraps.
-            graphs = Me.CreateGraphics()
-            m_Stocks.TotSymbLen = 0
-            For Each stock In m_Stocks
-                With stock
-                    .StockSymbolLen = CInt(graphs.MeasureString(.StockSymbol, fntSymbol).Width)
-                    .SymbLen = .StockSymbolLen
-                    .LastSalePriceLen = CInt(graphs.MeasureString(.LastSalePrice, fntLastSalePrice).Width)
-                    stock.SymbLen += .LastSalePriceLen
-                    ' NetChangePctLen holds a string, so it is converted with CDbl wherever it is
-                    ' summed. Example: a symbol 40 wide, price 35 and percent 20 give SymbLen 95.
-                    .NetChangePctLen = CStr(graphs.MeasureString(.NetChangePct, fntPercentChg).Width)
-                    stock.SymbLen = CInt(stock.SymbLen + CDbl(.NetChangePctLen))
-                    m_Stocks.TotSymbLen += .SymbLen
-                End With
-            Next
+            ' The UI thread measures, as it paints: libgdiplus' text layout is not safe on two
+            ' threads. The worker does not wait for it, since OnHandleDestroyed waits for the worker.
+            Me.BeginInvoke(New MethodInvoker(AddressOf MeasureStocks))
 
             'Control it loop until event is signaled again
             m_ChkStock.Reset()
@@ -161,6 +146,28 @@ Public Class StockSymbols
         ' OnHandleDestroyed blocks on this event, so it must be set on the only exit path of the
         ' loop.
         m_ChkStockStopped.Set()
+    End Sub
+
+    Private Sub MeasureStocks()
+        Dim stock As Stock
+        Dim graphs As System.Drawing.Graphics
+        ' Widths are measured with the same fonts Paint uses. TotSymbLen decides when the
+        ' scroll wraps.
+        graphs = Me.CreateGraphics()
+        m_Stocks.TotSymbLen = 0
+        For Each stock In m_Stocks
+            With stock
+                .StockSymbolLen = CInt(graphs.MeasureString(.StockSymbol, fntSymbol).Width)
+                .SymbLen = .StockSymbolLen
+                .LastSalePriceLen = CInt(graphs.MeasureString(.LastSalePrice, fntLastSalePrice).Width)
+                stock.SymbLen += .LastSalePriceLen
+                ' NetChangePctLen holds a string, so it is converted with CDbl wherever it is
+                ' summed. Example: a symbol 40 wide, price 35 and percent 20 give SymbLen 95.
+                .NetChangePctLen = CStr(graphs.MeasureString(.NetChangePct, fntPercentChg).Width)
+                stock.SymbLen = CInt(stock.SymbLen + CDbl(.NetChangePctLen))
+                m_Stocks.TotSymbLen += .SymbLen
+            End With
+        Next
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick

@@ -8,6 +8,8 @@ Public Class frmStockTicker
         ' Every setting, including the Windows Run entry, is persisted only here, when the form
         ' closes.
         Call SaveControlSettings()
+        ' Taken away here, on the UI thread: Mono's tray removal from the finalizer never returns.
+        NotifyIcon1.Dispose()
     End Sub
 
     Private Sub frmStockTicker_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -15,6 +17,20 @@ Public Class frmStockTicker
         Me.Height = TableLayoutPanel1.Height
         Me.Width = GetDesktopWidth()
 
+        ' The sponsored strip's menu runs the same commands as the bar's menu.
+        With SponsorStockSymbols1
+            AddHandler .mnuStockSymbols.Click, AddressOf mnuSS_StockSymbols_Click
+            AddHandler .mnuSlow.Click, AddressOf mnuSS_ScrollSpeed_Slow_Click
+            AddHandler .mnuMedium.Click, AddressOf mnuSS_ScrollSpeed_Medium_Click
+            AddHandler .mnuFast.Click, AddressOf mnuSS_ScrollSpeed_Fast_Click
+            AddHandler .mnuUpdateFrequency.Click, AddressOf mnuUpdateFrequency_Click
+            AddHandler .mnuTop.Click, AddressOf mnuSS_Placement_Top_Click
+            AddHandler .mnuBottom.Click, AddressOf mnuSS_Placement_Bottom_Click
+            AddHandler .mnuAlwaysOnTop.Click, AddressOf mnuSS_AlwaysOnTop_Click
+            AddHandler .mnuRefresh.Click, AddressOf mnuRefresh_Click
+            AddHandler .mnuAbout.Click, AddressOf mnuSS_About_Click
+            AddHandler .mnuExit.Click, AddressOf mnuSSExit_Click
+        End With
 
         ' Settings are applied after sizing, because placement depends on the layout height.
         LoadControlSettings()

@@ -54,6 +54,20 @@ Public Class MarqueeTests
     End Sub
 
     <Fact>
+    Public Sub SponsoredStripMenuRunsTheBarsCommands()
+        Dim form As New frmStockTicker()
+        form.Show()
+        Try
+            form.SponsorStockSymbols1.mnuSlow.PerformClick()
+            Assert.True(form.mnuSS_ScrollSpeed_Slow.Checked)
+            Assert.Equal(75L, form.StockSymbols1.ScrollSpeedInterval)
+            Assert.Equal(75L, form.SponsorStockSymbols1.ScrollSpeedInterval)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StartRestoresTheStoredSettings()
         Dim app As String = GetType(frmStockTicker).Assembly.GetName().Name
         SaveSetting(app, "Settings", "UpdateFrequency", "300000")
