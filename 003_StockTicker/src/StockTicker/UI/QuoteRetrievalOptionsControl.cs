@@ -131,13 +131,10 @@ namespace StockTicker.UI
 
 			if (success == false || interval < QuoteRetriever.MinRefreshInterval || interval > QuoteRetriever.MaxRefreshInterval)
 			{
-				if (interval < QuoteRetriever.MinRefreshInterval || interval > QuoteRetriever.MaxRefreshInterval)
-				{
-					string errorMsg = "Refresh interval must be between " + QuoteRetriever.MinRefreshInterval + " and " + QuoteRetriever.MaxRefreshInterval + " units";
+				string errorMsg = "Refresh interval must be between " + QuoteRetriever.MinRefreshInterval + " and " + QuoteRetriever.MaxRefreshInterval + " units";
 
-					this.ShowErrorForm(this.refreshEverytextBox, errorMsg);
-					return false;
-				}
+				this.ShowErrorForm(this.refreshEverytextBox, errorMsg);
+				return false;
 			}
 
 			return true;

@@ -141,15 +141,12 @@ namespace StockTicker.UI
             e.Graphics.TextRenderingHint = Antialias ? TextRenderingHint.AntiAlias : TextRenderingHint.SingleBitPerPixelGridFit;
             float x = offset;
             float y = (ClientSize.Height - Font.Height) / 2f;
-            Quote previous = null;
-            bool first = true;
-            foreach (TickerSymbol item in items)
+            for (int i = 0; i < items.Count; i++)
             {
+                TickerSymbol item = items[i];
                 // An error item has no quote: it stands alone.
-                if (!first && (item.Quote == null || item.Quote != previous))
+                if (i > 0 && (item.Quote == null || item.Quote != items[i - 1].Quote))
                     x += QuoteGap - ItemGap;
-                first = false;
-                previous = item.Quote;
                 string text = TextOf(item);
                 using (Brush brush = new SolidBrush(GetColor(item.TickType)))
                 {
