@@ -107,3 +107,9 @@ void *CreateRoundRectRgn(int left, int top, int right, int bottom, int widthElli
     deletePath(path);
     return region;
 }
+
+/*
+ * DeleteObject: Mono's Region.FromHrgn keeps the libgdiplus region it is given as its own, and frees
+ * it when the Region is disposed, so there is nothing left to free here.
+ */
+int DeleteObject(void *handle) { return handle != NULL; }

@@ -17,7 +17,7 @@ Public Class SponsorStockSymbols
     Private Shared m_bFeedConnected As Boolean = True
 
     Private m_XPos As Single = 0
-    Dim fntSymbol As New Font("Courie", 12, FontStyle.Bold)
+    Dim fntSymbol As New Font("Courier New", 12, FontStyle.Bold)
     Dim fntLastSalePrice As New Font("Arial", 10)
     Dim fntPercentChg As New Font("Arial", 8)
     Dim brNormal As New System.Drawing.SolidBrush(Color.White)
@@ -40,25 +40,27 @@ Public Class SponsorStockSymbols
         Dim row As Integer = 1
 
         Try
-            ' The list is cleared first, so a failed download leaves it empty or partly filled,
-            ' since errors are swallowed below.
-            m_Stocks.ClearALL()
-            Dim xmlReader As New System.Xml.XmlTextReader("http://feed.example/sstockxml.xml")
-            Dim strValue As String
-            xmlReader.WhitespaceHandling = Xml.WhitespaceHandling.None
-            xmlReader.DtdProcessing = Xml.DtdProcessing.Ignore
-            ' The first two nodes are skipped; after that the text of each start element is taken
-            ' as one symbol.
-            xmlReader.Read()
-            xmlReader.Read()
-            While (Not xmlReader.EOF)
+            ' The reader is closed however the reading ends.
+            Using xmlReader As New System.Xml.XmlTextReader("http://feed.example/sstockxml.xml")
+                Dim strValue As String
+                xmlReader.WhitespaceHandling = Xml.WhitespaceHandling.None
+                xmlReader.DtdProcessing = Xml.DtdProcessing.Ignore
+                ' The first two nodes are skipped; after that the text of each start element is
+                ' taken as one symbol.
                 xmlReader.Read()
-                If (xmlReader.IsStartElement) Then
-                    strValue = xmlReader.ReadString()
-                    m_Stocks.Add(strValue)
-                End If
-            End While
-            xmlReader.Close()
+                xmlReader.Read()
+                ' The list is cleared once the feed has answered, so a feed that can't be
+                ' reached keeps the symbols there are. An error further on, which is swallowed
+                ' below, leaves it partly filled.
+                m_Stocks.ClearALL()
+                While (Not xmlReader.EOF)
+                    xmlReader.Read()
+                    If (xmlReader.IsStartElement) Then
+                        strValue = xmlReader.ReadString()
+                        m_Stocks.Add(strValue)
+                    End If
+                End While
+            End Using
 
         Catch ex As Exception
 
@@ -73,9 +75,11 @@ Public Class SponsorStockSymbols
         While (WaitHandle.WaitAny(m_evts) = 0)
             If Not m_bStockEdit Then
                 Try
+                    ' Paint takes the same lock; it is held while the list is read, not while the
+                    ' request waits, so Paint never waits for the feed.
+                    Dim str As String = "http://finance.yahoo.com/d/quotes.csv?s="
+                    Dim i As Int16 = 0
                     SyncLock Me.Name
-                        Dim str As String = "http://finance.yahoo.com/d/quotes.csv?s="
-                        Dim i As Int16 = 0
                         For Each stk As Stock In m_Stocks
                             ' With QQQQ and SPY the query becomes "?s=QQQQ&s=SPY&f=...".
                             If (i > 0) Then
@@ -84,39 +88,44 @@ Public Class SponsorStockSymbols
                             str = str + stk.StockSymbol
                             i = i + 1
                         Next
-                        ' The reply is read by position below (0 symbol, 1 last price, 2 change, 3
-                        ' name), so the field list must keep that order.
-                        str = str + "&f=sl1c1n&e=.csv"
-                        ' An empty list sends no request and leaves m_bFeedConnected as it was.
-                        If (i > 0) Then
-                            ' Set before the request so one good reply clears an earlier failure.
-                            m_bFeedConnected = True
-                            Try
-                                Dim httpRequest As HttpWebRequest = CType(WebRequest.Create(str), HttpWebRequest)
-                                Dim httpResponse As HttpWebResponse = CType(httpRequest.GetResponse(), HttpWebResponse)
-                                Dim httpResponseStream As Stream = httpResponse.GetResponseStream()
-                                Dim sr As New StreamReader(httpResponse.GetResponseStream)
-                                Dim stkReply As String
-                                Dim stks() As String
-                                While sr.Peek >= 0
-                                    stkReply = sr.ReadLine
-                                    stks = Split(stkReply, ",")
-                                    Dim stk As Stock
-                                    ' The symbol arrives in quotes; they are stripped so it
-                                    ' matches the key the list was filled with.
-                                    stk = m_Stocks.Item(Replace(stks(0), """", ""))
-                                    stk.IssueName = Replace(stks(3), """", "")
-                                    stk.LastSalePrice = stks(1)
-                                    stk.NetChangePct = stks(2)
-                                End While
-                                sr.Close()
-                            Catch ex As Exception
-                                ' Any failure makes Paint show the notice and start
-                                ' FailedConnectTimer, which retries every 5 seconds.
-                                m_bFeedConnected = False
-                            End Try
-                        End If
                     End SyncLock
+                    ' The reply is read by position below (0 symbol, 1 last price, 2 change, 3
+                    ' name), so the field list must keep that order.
+                    str = str + "&f=sl1c1n&e=.csv"
+                    ' An empty list sends no request and leaves m_bFeedConnected as it was.
+                    If (i > 0) Then
+                        ' Set before the request so one good reply clears an earlier failure.
+                        m_bFeedConnected = True
+                        Try
+                            Dim httpRequest As HttpWebRequest = CType(WebRequest.Create(str), HttpWebRequest)
+                            ' Response and reader are closed on every path, a failed line's too.
+                            Using httpResponse As HttpWebResponse = CType(httpRequest.GetResponse(), HttpWebResponse)
+                                Dim httpResponseStream As Stream = httpResponse.GetResponseStream()
+                                Using sr As New StreamReader(httpResponse.GetResponseStream)
+                                    Dim stkReply As String
+                                    Dim stks() As String
+                                    ' ReadLine waits for data still on its way; Peek would see -1
+                                    ' at the end of each received part.
+                                    stkReply = sr.ReadLine
+                                    While stkReply IsNot Nothing
+                                        stks = Split(stkReply, ",")
+                                        Dim stk As Stock
+                                        ' The symbol arrives in quotes; they are stripped so it
+                                        ' matches the key the list was filled with.
+                                        stk = m_Stocks.Item(Replace(stks(0), """", ""))
+                                        stk.IssueName = Replace(stks(3), """", "")
+                                        stk.LastSalePrice = stks(1)
+                                        stk.NetChangePct = stks(2)
+                                        stkReply = sr.ReadLine
+                                    End While
+                                End Using
+                            End Using
+                        Catch ex As Exception
+                            ' Any failure makes Paint show the notice and start
+                            ' FailedConnectTimer, which retries every 5 seconds.
+                            m_bFeedConnected = False
+                        End Try
+                    End If
                     m_bStockUpdated = True
                     Me.Invalidate()
                 Catch ex As Exception
@@ -135,20 +144,21 @@ Public Class SponsorStockSymbols
     End Sub
 
     Private Sub MeasureStocks()
-        Dim gr As Graphics = Me.CreateGraphics
-        ' Reset before summing, since widths change whenever prices change; Paint uses the
-        ' total to know when the strip has left the screen.
-        m_Stocks.TotSymbLen = 0
-        ' Calclate the length taken to display all the stocks
-        For Each s As Stock In m_Stocks
-            s.StockSymbolLen = gr.MeasureString(s.StockSymbol, fntSymbol).Width
-            s.SymbLen = s.StockSymbolLen
-            s.LastSalePriceLen = gr.MeasureString(s.LastSalePrice, fntLastSalePrice).Width
-            s.SymbLen = s.SymbLen + s.LastSalePriceLen
-            s.NetChangePctLen = gr.MeasureString(s.NetChangePct, fntPercentChg).Width
-            s.SymbLen = s.SymbLen + s.NetChangePctLen
-            m_Stocks.TotSymbLen = m_Stocks.TotSymbLen + s.SymbLen
-        Next
+        Using gr As Graphics = Me.CreateGraphics
+            ' Reset before summing, since widths change whenever prices change; Paint uses the
+            ' total to know when the strip has left the screen.
+            m_Stocks.TotSymbLen = 0
+            ' Calclate the length taken to display all the stocks
+            For Each s As Stock In m_Stocks
+                s.StockSymbolLen = gr.MeasureString(s.StockSymbol, fntSymbol).Width
+                s.SymbLen = s.StockSymbolLen
+                s.LastSalePriceLen = gr.MeasureString(s.LastSalePrice, fntLastSalePrice).Width
+                s.SymbLen = s.SymbLen + s.LastSalePriceLen
+                s.NetChangePctLen = gr.MeasureString(s.NetChangePct, fntPercentChg).Width
+                s.SymbLen = s.SymbLen + s.NetChangePctLen
+                m_Stocks.TotSymbLen = m_Stocks.TotSymbLen + s.SymbLen
+            Next
+        End Using
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
@@ -166,6 +176,7 @@ Public Class SponsorStockSymbols
         m_StopChkStock.Set()
         ' Blocks the UI thread until the worker finishes its current pass and leaves the loop.
         m_ChkStockStopped.WaitOne()
+        MyBase.OnHandleDestroyed(e)
     End Sub
 
     Private Sub StockSymbols_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDoubleClick

@@ -86,7 +86,9 @@ Public Class StockSymbols
             If m_bStockEdit = False Then
                 Try
                     ' Paint locks the same Me.Name object around its FailedConnectTimer start and
-                    ' stop.
+                    ' stop, and OpenStockSymbolsWindow around its rebuild of the list. The lock is
+                    ' held while the list is read, not while the request waits, so Paint never
+                    ' waits for the feed.
                     SyncLock Me.Name
                         URL = "http://finance.yahoo.com/d/quotes.csv?s="
                         count = 0
@@ -97,39 +99,47 @@ Public Class StockSymbols
                             URL = URL & stock.StockSymbol
                             count = CShort(count + 1)
                         Next
+                    End SyncLock
 
-                        URL = URL & "&f=sl1c1n&e=.csv"
-                        If count > 0 Then
-                            ' The flag is set before each request and cleared on any exception.
-                            ' Paint reads it to choose between the ticker and the NOT_CONNECTED
-                            ' notice.
-                            m_bFeedConnected = True
-                            Try
-                                objReq = CType(System.Net.HttpWebRequest.Create(URL), System.Net.HttpWebRequest)
-                                objResp = CType(objReq.GetResponse(), System.Net.HttpWebResponse)
+                    URL = URL & "&f=sl1c1n&e=.csv"
+                    If count > 0 Then
+                        ' The flag is set before each request and cleared on any exception.
+                        ' Paint reads it to choose between the ticker and the NOT_CONNECTED
+                        ' notice.
+                        m_bFeedConnected = True
+                        Try
+                            objReq = CType(System.Net.HttpWebRequest.Create(URL), System.Net.HttpWebRequest)
+                            objResp = CType(objReq.GetResponse(), System.Net.HttpWebResponse)
+                            ' Response and reader are closed on every path, a failed line's too.
+                            Using objResp
                                 objResp.GetResponseStream()
                                 io = New System.IO.StreamReader(objResp.GetResponseStream())
-
-                                Do While io.Peek >= 0
+                                Using io
+                                    ' ReadLine waits for data still on its way; Peek would see
+                                    ' -1 at the end of each received part.
                                     lineIn = io.ReadLine()
-                                    s = Split(lineIn, ",")
-                                    ' Fields are read by position: 0 is the symbol, 1 the price, 2
-                                    ' the change and 3 the name, with quotes stripped. A line with
-                                    ' fewer than four fields throws, and the feed is then marked
-                                    ' disconnected.
-                                    stock = m_Stocks.Item(Replace(s(0), """", ""))
-                                    stock.IssueName = Replace(s(3), """", "")
-                                    stock.LastSalePrice = s(1)
-                                    stock.NetChangePct = s(2)
-                                Loop
-                                io.Close()
-                            Catch ex As Exception
-                                m_bFeedConnected = False
-                            End Try
-                        End If
-                        ' This is set even when the request failed or no symbols were sent.
-                        m_bStockUpdated = True
-                    End SyncLock
+                                    Do While lineIn IsNot Nothing
+                                        s = Split(lineIn, ",")
+                                        ' Fields are read by position: 0 is the symbol, 1 the
+                                        ' price, 2 the change and 3 the name, with quotes
+                                        ' stripped. A line with fewer than four fields throws, and
+                                        ' the feed is then marked disconnected.
+                                        SyncLock Me.Name
+                                            stock = m_Stocks.Item(Replace(s(0), """", ""))
+                                            stock.IssueName = Replace(s(3), """", "")
+                                            stock.LastSalePrice = s(1)
+                                            stock.NetChangePct = s(2)
+                                        End SyncLock
+                                        lineIn = io.ReadLine()
+                                    Loop
+                                End Using
+                            End Using
+                        Catch ex As Exception
+                            m_bFeedConnected = False
+                        End Try
+                    End If
+                    ' This is set even when the request failed or no symbols were sent.
+                    m_bStockUpdated = True
                     Invalidate()
                 Catch
 
@@ -168,6 +178,7 @@ Public Class StockSymbols
                 m_Stocks.TotSymbLen += .SymbLen
             End With
         Next
+        graphs.Dispose()
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
@@ -188,6 +199,7 @@ Public Class StockSymbols
         If Me.m_bSaveControlSettings = True Then
             SaveControlSettings()
         End If
+        MyBase.OnHandleDestroyed(e)
 
     End Sub
 
@@ -321,13 +333,16 @@ Public Class StockSymbols
         Next
 
         If osw.ShowDialog() = DialogResult.OK Then
-            ' While this flag is set the worker skips the fetch, so the list can be rebuilt.
+            ' While this flag is set the worker skips the fetch, so the list can be rebuilt. A
+            ' fetch already under way holds the lock while it reads the list.
             m_bStockEdit = True
-            m_Stocks.Clear()
-            For Each item In osw.lstSymbols.Items
-                m_Stocks.Add(CType(item, String))
+            SyncLock Me.Name
+                m_Stocks.Clear()
+                For Each item In osw.lstSymbols.Items
+                    m_Stocks.Add(CType(item, String))
 
-            Next
+                Next
+            End SyncLock
             Me.m_bStockEdit = False
             ' Fetch the new list immediately and restart the scroll from the right edge.
             m_ChkStock.Set()

@@ -184,7 +184,7 @@ Public Class frmStockTicker
 
             oRegKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\MICROSOFT\WINDOWS\CURRENTVERSION\RUN", True)
             If mnuSS_LaunchAtStartup.Checked Then
-                Dim sCurrentDir As String = Directory.GetCurrentDirectory().ToString + "\StockTicker.exe"
+                Dim sCurrentDir As String = System.Reflection.Assembly.GetExecutingAssembly().Location
                 oRegKey.SetValue("StockTicker", sCurrentDir)
                 oRegKey.Close()
             Else
@@ -260,7 +260,7 @@ Public Class frmStockTicker
                 Registry.CurrentUser.CreateSubKey("SOFTWARE\MICROSOFT\WINDOWS\CURRENTVERSION\RUN")
                 oRegKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\MICROSOFT\WINDOWS\CURRENTVERSION\RUN", True)
             End If
-            Dim sCurrentDir As String = Directory.GetCurrentDirectory().ToString + "\StockTicker.exe"
+            Dim sCurrentDir As String = System.Reflection.Assembly.GetExecutingAssembly().Location
             oRegKey.SetValue("StockTicker", sCurrentDir)
             oRegKey.Close()
             SaveSetting(System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Settings", "LaunchAtStartup", IIf(mnuSS_LaunchAtStartup.Checked = True, "Yes", "No"))

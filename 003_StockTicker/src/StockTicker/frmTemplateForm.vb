@@ -108,6 +108,7 @@ Public Class frmTemplateForm
     ''' seen until a new form is built.
     ''' </summary>
     Public Sub New()
+        InitializeComponent()
         m_hDesktop = GetDesktopWindow()
         GetWindowRect(CInt(m_hDesktop), m_rctDeskTop)
 

@@ -68,6 +68,42 @@ Public Class MarqueeTests
     End Sub
 
     <Fact>
+    Public Sub SponsoredStripKeepsItsSymbolsWhenTheFeedCannotBeReachedAndBothStripsSignalTheirEnd()
+        ' The tests reach no feed, so the strip starts with its fallback symbols.
+        Dim form As New frmStockTicker()
+        form.Show()
+        Dim ended As Integer = 0
+        AddHandler form.StockSymbols1.HandleDestroyed, Sub() ended += 1
+        AddHandler form.SponsorStockSymbols1.HandleDestroyed, Sub() ended += 1
+        Try
+            Dim stocks = CType(GetType(SponsorStockSymbols).GetField("m_Stocks", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Stocks)
+            GetType(SponsorStockSymbols).GetMethod("Timer1_Tick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form.SponsorStockSymbols1, New Object() {Nothing, EventArgs.Empty})
+            Assert.Equal(New String() {"QQQQ", "SPY"}, stocks.Cast(Of Stock)().Select(Function(s) s.StockSymbol).ToArray())
+        Finally
+            form.Close()
+        End Try
+        Assert.Equal(2, ended)
+    End Sub
+
+    <Fact>
+    Public Sub FirstStartPointsTheStartupEntryAtTheProgram()
+        SaveSetting(GetType(frmStockTicker).Assembly.GetName().Name, "Settings", "LaunchAtStartup", "")
+        ' Started from another folder, as a shortcut or the shell may do.
+        Dim folder As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = IO.Path.GetTempPath()
+        Try
+            Dim form As New frmStockTicker()
+            form.Show()
+            form.Close()
+        Finally
+            Environment.CurrentDirectory = folder
+        End Try
+        Using run = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("SOFTWARE\MICROSOFT\WINDOWS\CURRENTVERSION\RUN")
+            Assert.Equal(GetType(frmStockTicker).Assembly.Location, run.GetValue("StockTicker"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StartRestoresTheStoredSettings()
         Dim app As String = GetType(frmStockTicker).Assembly.GetName().Name
         SaveSetting(app, "Settings", "UpdateFrequency", "300000")
@@ -78,6 +114,9 @@ Public Class MarqueeTests
         SaveSetting(app, "Settings", "SymbolCount", "2")
         SaveSetting(app, "Settings", "Symbol_1", "AAA")
         SaveSetting(app, "Settings", "Symbol_2", "BBB")
+        ' The list is shared by every strip of the process, so other tests' forms leave theirs in it.
+        Dim stocks = CType(GetType(StockSymbols).GetField("m_Stocks", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Stocks)
+        stocks.Clear()
 
         Dim form As New frmStockTicker()
         form.Show()
@@ -91,7 +130,6 @@ Public Class MarqueeTests
             Assert.Equal(form.GetDesktopHeight() - form.TableLayoutPanel1.Height, form.Top)
             Assert.True(form.TopMost)
             Assert.False(form.mnuSS_LaunchAtStartup.Checked)
-            Dim stocks = CType(GetType(StockSymbols).GetField("m_Stocks", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Stocks)
             Assert.Equal(New String() {"AAA", "BBB"}, stocks.Cast(Of Stock)().Select(Function(s) s.StockSymbol).ToArray())
         Finally
             form.Close()

@@ -55,6 +55,8 @@ public class AppTests
             TestSetup.PumpUntil(() => portfolioView.Visible, 10);
             Assert.True(portfolioView.Visible);
         }
+        // The channel and its port are given back at the end.
+        Assert.DoesNotContain(System.Runtime.Remoting.Channels.ChannelServices.RegisteredChannels, channel => channel.GetType().Name == "IpcChannel");
     }
 
     [Fact]
@@ -97,11 +99,11 @@ public class AppTests
             BugReportEventArgs sent = null;
             manager.OnSendBugReportCompleted += (sender, e) => sent = e;
 
-            manager.SendBugReport(new BugReportData { EmailAddress = "jane@example.org", Description = "frozen" });
+            manager.SendBugReport(new BugReportData { EmailAddress = "jane@example.org", Description = "frozen & slow=yes" });
             TestSetup.PumpUntil(() => sent != null, 10);
             Assert.True(sent.Success);
             Assert.Equal("Thanks", sent.Message);
-            Assert.Contains(proxy.Requests, r => r.StartsWith("POST " + ProductInfo.GetBugReportUrl() + "/?email=jane@example.org&") && r.Contains("description=frozen"));
+            Assert.Contains(proxy.Requests, r => r.StartsWith("POST " + ProductInfo.GetBugReportUrl() + "/?email=jane%40example.org&") && r.Contains("&description=frozen%20%26%20slow%3Dyes&os="));
 
             proxy.Dispose();
             sent = null;

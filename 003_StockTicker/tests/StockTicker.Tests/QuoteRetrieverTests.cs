@@ -8,10 +8,20 @@ using Xunit;
 public class QuoteRetrieverTests
 {
     [Fact]
-    public void FiveEmptyDownloadsSwitchTheSourceToMsn()
+    public void FiveEmptyDownloadsSwitchTheSourceToMsnAndThenGiveUp()
     {
         Settings settings = TestSetup.NewSettings();
-        using (var proxy = new TestProxy(request => string.Empty))
+        int yahooRequests = 0;
+        // From the fifth empty Yahoo reply on, the refresh interval is a minute, which the switch
+        // must not wait for; MSN's replies set it back to a second.
+        using (var proxy = new TestProxy(request =>
+        {
+            if (request.Contains("download.finance.yahoo.com") && ++yahooRequests == 5)
+                settings.Set(QuoteRetriever.RefreshEveryNumberSetting, 60);
+            if (request.Contains("data.msn.com/"))
+                settings.Set(QuoteRetriever.RefreshEveryNumberSetting, 1);
+            return string.Empty;
+        }))
         using (ComponentManager components = TestSetup.CreateComponents(settings, proxy, new Stock("MSFT", Exchange.NASDAQ)))
         {
             var notifications = new List<string>();
@@ -26,6 +36,10 @@ public class QuoteRetrieverTests
             }
             TestSetup.PumpUntil(() => proxy.Requests.Exists(r => r.Contains("data.msn.com/")), 10);
             Assert.Contains(proxy.Requests, r => r.StartsWith("GET http://data.msn.com/external/standalone/tickerDataforMyQs.aspx?ajax=true&symbols=MSFT,"));
+
+            // MSN failing as well ends the switching.
+            TestSetup.PumpUntil(() => notifications.Contains("No quote sources working"), 40);
+            Assert.Equal(new[] { "MSN", "No quote sources working" }, notifications);
         }
     }
 }

@@ -62,7 +62,17 @@ public class SettingsAndPortfolioTests
         Portfolio second = new Portfolio("Canada");
         second.Stocks.Add(new Stock("RY", Exchange.TSX));
         manager.SetPortfolios(new PortfolioList { first, second }, second);
-        manager.Save();
+        // Saved under a culture with a decimal comma, loaded under another.
+        System.Globalization.CultureInfo culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+        System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("de-DE");
+        try
+        {
+            manager.Save();
+        }
+        finally
+        {
+            System.Threading.Thread.CurrentThread.CurrentCulture = culture;
+        }
 
         PortfolioManager loaded = new PortfolioManager(settings, new Notifier());
         loaded.Load();
@@ -95,6 +105,16 @@ public class SettingsAndPortfolioTests
             Press(window, "NewButton");
             Application.DoEvents();
             Press(window, "OKButton");
+
+            // A name freed by a delete is not handed out while a later one is still in use.
+            controller.Visible = true;
+            Press(window, "NewButton");
+            Press(window, "NewButton");
+            CustomTabControl tabs = FindAll<CustomTabControl>(window).First();
+            tabs.RemoveTab(tabs.Tabs[2]);
+            Press(window, "NewButton");
+            Assert.Equal(new[] { "My First Portfolio", "Portfolio", "Portfolio 3", "Portfolio 4" }, tabs.Tabs.Select(tab => tab.Title));
+            Press(window, "CancelButton");
         }
         Assert.Equal(new[] { "My First Portfolio", "Portfolio" }, Enumerable.Range(0, manager.GetCount()).Select(i => manager.GetAt(i).Name));
         Stock msft = manager.GetAt(0).Stocks.Single();

@@ -38,6 +38,9 @@ public class TickerTests
         Assert.Equal(TickType.Down, items[1].TickType);
         Assert.Same(quote, items[0].Quote);
         Assert.Equal(6, new QuoteFormatter().Format(quote).Count);
+        var small = new Quote { Price = 0.000005, Volume = 3000000000L };
+        Assert.Equal(new[] { (0.000005m).ToString(), "3,000,000,000" },
+                     new QuoteFormatter(QuoteFormatter.Price + QuoteFormatter.Volume).Format(small).ConvertAll(i => i.Text).ToArray());
         Assert.Throws<ArgumentOutOfRangeException>(() => new QuoteFormatter("$symbol$bogus"));
         Assert.Throws<ArgumentOutOfRangeException>(() => new QuoteFormatter("symbol"));
     }

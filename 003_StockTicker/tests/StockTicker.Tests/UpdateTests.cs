@@ -82,6 +82,25 @@ public class UpdateTests
     }
 
     [Fact]
+    public void ADueScheduledCheckRunsAtStartAndTheScheduleGoesOn()
+    {
+        Settings settings = TestSetup.NewSettings();
+        using (var proxy = new TestProxy(request => UpdateFile("StockTicker", "1.1.0.0", "Setup.exe")))
+        {
+            proxy.Use();
+            var manager = new UpdateManager(settings, new Notifier());
+            UpdateManager.CheckForUpdatesEventArgs result = null;
+            manager.OnCheckForUpdatesComplete += (sender, e) => result = e;
+            manager.Start();
+            TestSetup.PumpUntil(() => result != null, 20);
+            Assert.Equal(CheckForUpdatesResult.UpdateAvailable, result.Result);
+            Assert.False(result.UserInitiated);
+            Assert.NotNull(TestSetup.Member(manager, "updateTimer"));
+            manager.Stop();
+        }
+    }
+
+    [Fact]
     public void AFailedCheckTakesBackTheOfferedDownload()
     {
         Settings settings = TestSetup.NewSettings();

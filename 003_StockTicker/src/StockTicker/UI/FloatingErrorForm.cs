@@ -16,6 +16,11 @@ namespace StockTicker.UI
 		/// This control has focus when this form is shown.
 		/// </summary>
 		private Control attachedControl;
+
+		/// <summary>
+		/// The attached control's top-level window, whose moves and hiding close this form.
+		/// </summary>
+		private Control parent;
 		
 		/// <summary>
 		/// This timer is used to fade this form into view when it is shown.
@@ -49,15 +54,17 @@ namespace StockTicker.UI
 				Height = (int)size.Height + 1;
 			}
 
-			// Make this form into a rounded rectangle
-			Region = Region.FromHrgn(NativeMethods.CreateRoundRectRgn(0, 0, Width, Height, 5, 5));
+			// Make this form into a rounded rectangle. The region is copied, so the handle is freed.
+			IntPtr roundRectRegion = NativeMethods.CreateRoundRectRgn(0, 0, Width, Height, 5, 5);
+			Region = Region.FromHrgn(roundRectRegion);
+			NativeMethods.DeleteObject(roundRectRegion);
 
 			// Set the attached control and register for events
 			attachedControl = controlToAttachTo;
 			// Any edit to the attached control closes the popup.
 			attachedControl.TextChanged += attachedControl_TextChanged;
 
-			Control parent = attachedControl.Parent;
+			parent = attachedControl.Parent;
 			// This walks up to the top-level control so that moving or hiding the owning window
 			// closes the popup. The attached control must already have a Parent.
 			while (parent.Parent != null)
@@ -120,10 +127,12 @@ namespace StockTicker.UI
 			Application.DoEvents();
 			timer.Start();
 
-			attachedControl.LostFocus += delegate(object sender, EventArgs e)
-			{
-				this.Close();
-			};
+			attachedControl.LostFocus += attachedControl_LostFocus;
+		}
+
+		void attachedControl_LostFocus(object sender, EventArgs e)
+		{
+			this.Close();
 		}
 
 		/// <summary>
@@ -155,6 +164,11 @@ namespace StockTicker.UI
 				{
 					components.Dispose();
 				}
+				// The attached control and its window outlive this form, so its handlers go.
+				attachedControl.TextChanged -= attachedControl_TextChanged;
+				attachedControl.LostFocus -= attachedControl_LostFocus;
+				parent.Move -= parent_Move;
+				parent.VisibleChanged -= parent_VisibleChanged;
 			}
 			base.Dispose(disposing);
 		}

@@ -94,7 +94,8 @@ namespace StockTicker.UI
         }
 
         /// <summary>
-        /// Counts titles starting with "Portfolio". None gives "Portfolio"; two give "Portfolio 3".
+        /// Counts titles starting with "Portfolio". None gives "Portfolio"; two give "Portfolio 3",
+        /// or the next number not in use.
         /// </summary>
         private string GetValidTabName()
         {
@@ -114,7 +115,14 @@ namespace StockTicker.UI
                 return name;
             }
 
-            return name + " " + (count + 1);
+            // After a delete, the next number may still be taken: "Portfolio 3" stays when
+            // "Portfolio 2" goes.
+            int number = count + 1;
+            while (this.customTabControl.Tabs.Exists(tab => tab.Title == name + " " + number))
+            {
+                number++;
+            }
+            return name + " " + number;
         }
 
         /// <summary>
@@ -218,6 +226,8 @@ namespace StockTicker.UI
                         if (result == DialogResult.OK)
                         {
                             this.customTabControl.RemoveTab(activeTab);
+                            // The removed tab may have been the one holding OK back.
+                            this.tab_OnDeletableCountChanged(activeTab, null);
                         }
 
                         this.EnableDeletion();

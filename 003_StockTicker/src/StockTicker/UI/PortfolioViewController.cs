@@ -43,11 +43,7 @@ namespace StockTicker.UI
             quoteRetriever = componentManager.Get<QuoteRetriever>();
             // The view is updated from the retriever's event. If that event is raised off the UI
             // thread, the grid is touched from that thread.
-            quoteRetriever.OnQuotesRetrieved +=
-                (sender, e) =>
-                {
-                    UpdateUI(e);
-                };
+            quoteRetriever.OnQuotesRetrieved += quoteRetriever_OnQuotesRetrieved;
 
             // subscribe to setting changed events
             this.settings.SettingChanged += settings_SettingChanged;
@@ -72,8 +68,10 @@ namespace StockTicker.UI
             {
                 try
                 {
-                    System.Drawing.Font temp = new System.Drawing.Font(this.settings.Get<string>(PortfolioView.FontSetting), this.settings.Get<int>(PortfolioView.FontSizeSetting));
-                    defFaceName = temp.Name;
+                    using (System.Drawing.Font temp = new System.Drawing.Font(this.settings.Get<string>(PortfolioView.FontSetting), this.settings.Get<int>(PortfolioView.FontSizeSetting)))
+                    {
+                        defFaceName = temp.Name;
+                    }
                 }
                 catch (ArgumentException e)
                 {
@@ -155,6 +153,7 @@ namespace StockTicker.UI
                 // The handler is removed on dispose so that the shared Settings object does not
                 // keep this controller alive or call into a disposed window.
                 settings.SettingChanged -= new Settings.SettingChangedHandler(settings_SettingChanged);
+                quoteRetriever.OnQuotesRetrieved -= quoteRetriever_OnQuotesRetrieved;
             }
 
             base.Dispose(disposing);

@@ -91,7 +91,7 @@ namespace StockTicker.UI
 			}
 			catch (ArgumentException ex)
 			{
-				logger.WarnException("Failed to set desired font: {0}:{1} is not a valid font.", ex);
+				logger.WarnException(string.Format("Failed to set desired font: {0}:{1} is not a valid font.", fontName, fontSize), ex);
 
 				font = new Font("Arial", fontSize);
 			}

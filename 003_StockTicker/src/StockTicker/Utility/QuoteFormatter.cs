@@ -243,9 +243,8 @@ namespace StockTicker.Utility
 
         public TickerSymbol FormatVolume(Quote quote)
         {
-            // The cast to int throws if Volume is null. FormatQuote checks for null before calling
-            // this.
-            return new TickerSymbol(StringUtils.GetFormattedNumber((int)quote.Volume));
+            // The cast throws if Volume is null. FormatQuote checks for null before calling this.
+            return new TickerSymbol(StringUtils.GetFormattedNumber((long)quote.Volume));
         }
 
         public TickerSymbol FormatPercentChange(Quote quote)

@@ -17,7 +17,7 @@ namespace StockTicker.Utility
         /// <summary>
         /// Adds thousands separators, for example 1234567 gives "1,234,567". Zero gives "0".
         /// </summary>
-        public static string GetFormattedNumber(int value)
+        public static string GetFormattedNumber(long value)
         {
             return value.ToString(@"#,###,###,##0");
         }
@@ -35,8 +35,9 @@ namespace StockTicker.Utility
             {
                 // Small values keep all their decimals. For 0.005, the fraction text "0.005" minus
                 // the leading "0." leaves 3 digits, so the result is rounded to 3 places: "0.005".
+                // The text is fixed-point, as the default form writes 0.000005 as "5E-06".
                 double doub = value - (int)value;
-                string two = doub.ToString();
+                string two = doub.ToString("0.#####################");
                 two = two.Substring(2, two.Length - 2);
                 s = Math.Round((decimal)value, two.Length).ToString();
             }

@@ -47,17 +47,16 @@ namespace StockTicker.Components.BugReporter
         }
 
         /// <summary>
-        /// Values are joined as they are, with no URL encoding, so an '&amp;' or '=' inside a value
-        /// changes the query's fields.
+        /// Each value is URL-encoded, so an '&amp;' or '=' inside it stays part of that value.
         /// </summary>
         public string QueryString
         {
             get
             {
-                return "?email=" + EmailAddress +
-                    "&version=" + Version +
-                    "&description=" + Description +
-                    "&os=" + System;
+                return "?email=" + Uri.EscapeDataString(EmailAddress) +
+                    "&version=" + Uri.EscapeDataString(Version) +
+                    "&description=" + Uri.EscapeDataString(Description) +
+                    "&os=" + Uri.EscapeDataString(System);
             }
         }
 

@@ -53,6 +53,11 @@ namespace StockTicker.Components.IPCService
 
         protected virtual void Dispose(bool disposing)
         {
+            if (disposing)
+            {
+                // Frees the named port, so the next start can register it again.
+                ChannelServices.UnregisterChannel(channel);
+            }
         }
         #endregion
 

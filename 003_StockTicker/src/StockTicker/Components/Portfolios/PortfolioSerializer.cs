@@ -1,6 +1,7 @@
 #region
 
 using System;
+using System.Globalization;
 using System.IO;
 using System.Text;
 using System.Xml;
@@ -69,11 +70,10 @@ namespace StockTicker.Components.Portfolios
                                 writer.WriteElementString(EXCHANGE, stock.Exchange.ToString());
                                 writer.WriteElementString(SYMBOL, stock.Symbol);
                                 writer.WriteElementString(SHARES, stock.NumberOfShares.ToString());
-                                // Numbers are written with the current culture and read back with
-                                // Convert, which also uses the current culture. A file therefore
-                                // reads correctly only under the culture that wrote it.
-                                writer.WriteElementString(PURCHASE_PRICE, stock.PurchasePrice.ToString());
-                                writer.WriteElementString(COMMISION, stock.Commision.ToString());
+                                // Prices are written and read with the invariant culture, so a
+                                // file reads the same under any regional number format.
+                                writer.WriteElementString(PURCHASE_PRICE, stock.PurchasePrice.ToString(CultureInfo.InvariantCulture));
+                                writer.WriteElementString(COMMISION, stock.Commision.ToString(CultureInfo.InvariantCulture));
                                 writer.WriteElementString(NOTE, stock.Note.ToString());
                                 writer.WriteEndElement();
                             }
@@ -139,8 +139,8 @@ namespace StockTicker.Components.Portfolios
                                 Exchange exchange = (Exchange)Enum.Parse(typeof(Exchange), reader.ReadElementString(EXCHANGE));
                                 string symbol = reader.ReadElementString(SYMBOL);
                                 int shares = Convert.ToInt32(reader.ReadElementString(SHARES));
-                                double purchasePrice = Convert.ToDouble(reader.ReadElementString(PURCHASE_PRICE));
-                                double commision = Convert.ToDouble(reader.ReadElementString(COMMISION));
+                                double purchasePrice = Convert.ToDouble(reader.ReadElementString(PURCHASE_PRICE), CultureInfo.InvariantCulture);
+                                double commision = Convert.ToDouble(reader.ReadElementString(COMMISION), CultureInfo.InvariantCulture);
                                 string note = string.Empty;
 
                                 // A stock element without a note reads as an empty note instead of

@@ -123,7 +123,13 @@ namespace StockTicker.Components.QuoteRetriever
                             // in the reply.
                             SetQuoteExchangeSymbol(ref quote, xmlReader.GetAttribute("Symbol"), stocks[symbolNumber].Exchange);
 
-                            quote.Price = double.Parse(xmlReader.GetAttribute("Price"), CultureInfo.InvariantCulture);
+                            // An invalid symbol comes back with an empty price; a bad exchange
+                            // keeps its own status.
+                            if (!double.TryParse(xmlReader.GetAttribute("Price"), NumberStyles.Float, CultureInfo.InvariantCulture, out quote.Price)
+                                && quote.Status != QuoteStatus.BadExchange)
+                            {
+                                quote.Status = QuoteStatus.BadSymbol;
+                            }
                             string changeStr = xmlReader.GetAttribute("Change");
                             // A change of "0" comes without a sign, so it is set directly.
                             if (changeStr.Equals("0"))
@@ -147,14 +153,18 @@ namespace StockTicker.Components.QuoteRetriever
                             if (volume != null)
                             {
                                 // Thousands separators are removed: "98,376" becomes 98376.
-                                // Non-numeric text such as "DNA" throws.
-                                quote.Volume = long.Parse(volume.Replace(",", String.Empty), CultureInfo.InvariantCulture);
+                                // Non-numeric text such as "DNA" leaves the volume unknown.
+                                long todayVolume;
+                                if (long.TryParse(volume.Replace(",", String.Empty), NumberStyles.Integer, CultureInfo.InvariantCulture, out todayVolume))
+                                {
+                                    quote.Volume = todayVolume;
+                                }
                             }
 
                             string change = xmlReader.GetAttribute("Pullback");
-                            // Drops the trailing percent sign: "+0.96%" becomes 0.96.
+                            // Drops the trailing percent sign: "+0.96%" becomes 0.96. "N/A" leaves 0.
                             change = change.Substring(0, change.Length - 1);
-                            quote.PercentChange = double.Parse(change, CultureInfo.InvariantCulture);
+                            double.TryParse(change, NumberStyles.Float, CultureInfo.InvariantCulture, out quote.PercentChange);
                         }
                         else if (xmlReader.NodeType == XmlNodeType.Comment)
                         {
@@ -165,11 +175,13 @@ namespace StockTicker.Components.QuoteRetriever
 
                             symbolNumber++;
 
-                            int symbolIndex = xmlReader.Value.LastIndexOf("id:") + 1;
+                            // The symbol follows the last "Symbol: " in the comment.
+                            int symbolIndex = xmlReader.Value.LastIndexOf("Symbol: ");
 
                             if (symbolIndex != -1)
                             {
-                                string symbol = xmlReader.Value.Substring(symbolIndex, xmlReader.Value.Length - symbolIndex);
+                                symbolIndex += "Symbol: ".Length;
+                                string symbol = xmlReader.Value.Substring(symbolIndex, xmlReader.Value.Length - symbolIndex).Trim();
                                 SetQuoteExchangeSymbol(ref quote, symbol, stocks[symbolNumber].Exchange);
 
                                 // If the exchange is bad then Status should already be set.
@@ -210,16 +222,16 @@ namespace StockTicker.Components.QuoteRetriever
             }
             else if (inSymbol.StartsWith("FRA:"))
             {
-                quote.Symbol = inSymbol.Remove(0, 3);
+                quote.Symbol = inSymbol.Remove(0, 4);
             }
             else if (inSymbol.StartsWith("LON:"))
             {
-                quote.Symbol = inSymbol.Remove(0, 3);
+                quote.Symbol = inSymbol.Remove(0, 4);
             }
             else if (inSymbol.StartsWith("AX:"))
             {
                 // Bad exchange code determined by comparing our data with MSN Finance
-                quote.Symbol = inSymbol.Remove(0, 4);
+                quote.Symbol = inSymbol.Remove(0, 3);
                 // AX and MCE replies are marked BadExchange, and the comment branch keeps that
                 // status instead of setting BadSymbol.
                 quote.Status = QuoteStatus.BadExchange;
@@ -227,7 +239,7 @@ namespace StockTicker.Components.QuoteRetriever
             else if (inSymbol.StartsWith("MCE:"))
             {
                 // Bad exchange code determined by comparing our data with MSN Finance
-                quote.Symbol = inSymbol.Remove(0, 3);
+                quote.Symbol = inSymbol.Remove(0, 4);
                 quote.Status = QuoteStatus.BadExchange;
             }
             else

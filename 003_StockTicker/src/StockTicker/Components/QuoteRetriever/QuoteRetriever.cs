@@ -158,6 +158,8 @@ namespace StockTicker.Components.QuoteRetriever {
                             // consecutive failures (5), providers are switched. Once
                             // isAllowedToContinue is false, failures are no longer counted.
                             if (downloadedData == string.Empty) {
+                                // Set before a switch, which asks for the new provider sooner.
+                                refreshAt = NextRefreshAt();
                                 if (isAllowedToContinue) {
                                     tryCounter++;
                                     Thread.Sleep(1000);
@@ -176,7 +178,6 @@ namespace StockTicker.Components.QuoteRetriever {
                                     }
                                 }
 
-                                refreshAt = NextRefreshAt();
                                 continue;
                             }
 
@@ -280,8 +281,14 @@ namespace StockTicker.Components.QuoteRetriever {
 
             // 0 and 1 follow the QuoteSource order (Yahoo, Msn). The setting itself is left as is;
             // CreateQuoteInterfaces picks the other provider because the current one is now marked
-            // false.
-            switch (settings.Get<int>(QuoteSourceSetting)) {
+            // false. After a first switch the provider in use, the one that failed, is the other.
+            int failedSource = settings.Get<int>(QuoteSourceSetting);
+            if (failedSource == (int)QuoteSource.Yahoo && !sourceStatus[QuoteSource.Yahoo]) {
+                failedSource = (int)QuoteSource.Msn;
+            } else if (failedSource == (int)QuoteSource.Msn && !sourceStatus[QuoteSource.Msn]) {
+                failedSource = (int)QuoteSource.Yahoo;
+            }
+            switch (failedSource) {
                 case 0:
                     sourceStatus[QuoteSource.Yahoo] = false;
                     newQuoteProvider = "MSN";

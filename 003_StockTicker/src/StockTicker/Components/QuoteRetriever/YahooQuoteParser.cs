@@ -194,10 +194,18 @@ namespace StockTicker.Components.QuoteRetriever
 				quote.Symbol = symbol.Substring(0, symbol.Length - 3);
 				quote.Exchange = Exchange.Madrid;
 			}
+			else if (symbol.EndsWith(".PK"))
+			{
+				quote.Symbol = symbol.Substring(0, symbol.Length - 3);
+				quote.Exchange = Exchange.PinkSheets;
+			}
+			else if (symbol.EndsWith(".OB"))
+			{
+				quote.Symbol = symbol.Substring(0, symbol.Length - 3);
+				quote.Exchange = Exchange.OTC;
+			}
 			else
 			{
-				// Pink Sheets and OTC suffixes are not recognised here, so such symbols keep their
-				// suffix and are tagged as NASDAQ.
 				quote.Symbol = symbol;
 				// Yahoo does not tag NASDAQ symbols with an extension
 				quote.Exchange = Exchange.NASDAQ;

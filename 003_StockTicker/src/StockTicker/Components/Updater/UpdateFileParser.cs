@@ -62,12 +62,15 @@ namespace StockTicker.Components.Updater
 						reader.XmlResolver = null;
 
 						// The root must be UpdateFiles; any other root throws, which is caught
-						// below and gives an empty list.
-						reader.ReadStartElement("UpdateFiles");
+						// below and gives an empty list. The reader stays on the root, so the
+						// loop's first Read reaches its first child.
+						if (!reader.IsStartElement("UpdateFiles"))
+							throw new XmlException("The update file's root is not UpdateFiles.");
 
 						while (reader.Read())
 						{
-							if (reader.NodeType == XmlNodeType.Element)
+							// A self-closing element holds no update.
+							if (reader.NodeType == XmlNodeType.Element && !reader.IsEmptyElement)
 							{
 								UpdateDescription update = new UpdateDescription();
 								// The product name is read as the first attribute by position, not
@@ -76,9 +79,9 @@ namespace StockTicker.Components.Updater
 
 								// each update file contains 3 items: 
 								//   ChangesURL, ProductVersion and DownloadURL
-								while (reader.NodeType != XmlNodeType.EndElement || reader.Name != "UpdateFile")
+								// The end of the file also ends the update.
+								while ((reader.NodeType != XmlNodeType.EndElement || reader.Name != "UpdateFile") && reader.Read())
 								{
-									reader.Read();
 									if (reader.NodeType == XmlNodeType.Element)
 									{
 										if (reader.Name == "ProductVersion")

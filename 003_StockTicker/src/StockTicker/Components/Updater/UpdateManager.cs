@@ -168,6 +168,10 @@ namespace StockTicker.Components.Updater
                 this.updateLocalFilePath = this.GetLocalSaveFileName(this.updateURL);
                 logger.Info("Starting update download from " + this.updateURL + " to " + this.updateLocalFilePath);
 
+                if (webClient != null)
+                {
+                    webClient.Dispose();
+                }
                 webClient = new WebClient();
                 webClient.DownloadProgressChanged += new DownloadProgressChangedEventHandler(OnDownloadFilePercentComplete);
                 webClient.DownloadFileCompleted += new AsyncCompletedEventHandler(OnDownloadFileComplete);
@@ -315,18 +319,18 @@ namespace StockTicker.Components.Updater
                 TimeSpan span = DateTime.Now.Subtract(this.updateSettings.LastCheckDate);
                 if (span.Days >= this.updateSettings.Days || this.updateSettings.LastCheckDate == DateTime.MinValue)
                 {
-                    // don't need a timer - just need to be the OnStartup stuff, that will also set next timer.
+                    // check now; the timer below then waits for the next check.
                     logger.Info(span.Days + " days since last check - checking now to see if an update is available.");
                     this.Check(false);
                 }
                 else
                 {
                     logger.Info("** Still waiting to check for updates - just starting timer.");
-                    this.updateTimer = new System.Timers.Timer((double)30000);
-                    this.updateTimer.Elapsed += new ElapsedEventHandler(this.OnTimerElapsed);
-                    this.updateTimer.AutoReset = true;
-                    this.updateTimer.Start();
                 }
+                this.updateTimer = new System.Timers.Timer((double)30000);
+                this.updateTimer.Elapsed += new ElapsedEventHandler(this.OnTimerElapsed);
+                this.updateTimer.AutoReset = true;
+                this.updateTimer.Start();
             }
             this.firstRun = false;
         }
@@ -463,6 +467,7 @@ namespace StockTicker.Components.Updater
                 {
                     // hand the result over to the UI thread
                     this.eventsInvoker.BeginInvoke(new DownloadStringCompletedEventHandler(this.wcu_DownloadStringCompleted), new object[] { s, completedArgs });
+                    wcu.Dispose();
                 };
                 wcu.DownloadStringAsync(new Uri(this.autoUpdateFileUrl), userInitiated);
             };

@@ -68,5 +68,14 @@ namespace StockTicker.Components.WindowBehavior
             base.OnFormMouseDown(sender, e);
         }
 
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing)
+            {
+                _theMenu.Dispose();
+            }
+            base.Dispose(disposing);
+        }
+
     }
 }

@@ -26,7 +26,8 @@ namespace StockTicker.Components.WindowBehavior
 
         protected override void OnFormMouseUp(object sender, MouseEventArgs e)
         {
-            if (e.Button == MouseButtons.Left)
+            // Only a drag that this behavior began is ended here.
+            if (e.Button == MouseButtons.Left && _dragging)
             {
                 _dragging = false;
                 (form as IWindowBehaviorTarget).EndOperation();

@@ -32,7 +32,8 @@ namespace StockTicker.Components.WindowBehavior
 
         protected override void OnFormMouseUp(object sender, MouseEventArgs e)
         {
-            if (e.Button == MouseButtons.Left)
+            // Only a resize that this behavior began is ended here.
+            if (e.Button == MouseButtons.Left && _sizing)
             {
                 _sizing = false;
                 // Releases the lock taken on mouse down so dragging works again.

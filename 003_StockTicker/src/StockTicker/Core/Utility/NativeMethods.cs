@@ -10,5 +10,11 @@ namespace StockTicker.Core.Utility
         /// </summary>
         [DllImport("gdi32.dll")]
         public static extern IntPtr CreateRoundRectRgn(int left, int top, int right, int bottom, int widthEllipse, int heightEllipse);
+
+        /// <summary>
+        /// Frees a region or other GDI object (gdi32).
+        /// </summary>
+        [DllImport("gdi32.dll")]
+        public static extern bool DeleteObject(IntPtr handle);
     }
 }
