@@ -54,7 +54,7 @@ namespace StockTicker.UI
 				Height = (int)size.Height + 1;
 			}
 
-			// Make this form into a rounded rectangle. The region is copied, so the handle is freed.
+			// Make this form into a rounded rectangle. The Region keeps a copy, so the handle is freed.
 			IntPtr roundRectRegion = NativeMethods.CreateRoundRectRgn(0, 0, Width, Height, 5, 5);
 			Region = Region.FromHrgn(roundRectRegion);
 			NativeMethods.DeleteObject(roundRectRegion);
@@ -130,6 +130,11 @@ namespace StockTicker.UI
 			attachedControl.LostFocus += attachedControl_LostFocus;
 		}
 
+		/// <summary>
+		/// Handles an event from the attached control.
+		/// </summary>
+		/// <param name="sender">The object raising the event.</param>
+		/// <param name="e">Information about the event.</param>
 		void attachedControl_LostFocus(object sender, EventArgs e)
 		{
 			this.Close();
