@@ -14,7 +14,7 @@ namespace Main.CustomTabs
 {
     /// <summary>
     /// Tab that edits one portfolio's holdings in a grid and reports the number of cells currently
-    /// holding an error through DeletableCountChanged.
+    /// holding an error through ErrorCountChanged.
     /// </summary>
     internal sealed class PortfolioManagementTab : CustomTab
     {
@@ -38,18 +38,18 @@ namespace Main.CustomTabs
         public new Form ParentForm = null;
 
         /// <summary>
-        /// Carries the current error count to DeletableCountChanged subscribers.
+        /// Carries the current error count to ErrorCountChanged subscribers.
         /// </summary>
-        public sealed class DeletableCountChangedEventArgs: EventArgs
+        public sealed class ErrorCountChangedEventArgs: EventArgs
         {
             public int errors;
-            public DeletableCountChangedEventArgs(int e)
+            public ErrorCountChangedEventArgs(int e)
             {
                 errors = e;
             }
         }
-        public delegate void DeletableCountChangedHandler(object sender, DeletableCountChangedEventArgs e);
-        public event DeletableCountChangedHandler DeletableCountChanged;
+        public delegate void ErrorCountChangedHandler(object sender, ErrorCountChangedEventArgs e);
+        public event ErrorCountChangedHandler ErrorCountChanged;
 
         private void InitializeComponent()
         {
@@ -345,27 +345,27 @@ namespace Main.CustomTabs
                 // For example, with 2 errors, a valid cell that becomes invalid raises the count
                 // to 3 and raises the event.
                 _errors++;
-                OnStatRender(_errors);
+                OnErrorCountChanged(_errors);
             }
             else if (cell.ErrorText.Length == 0 && oldError.Length > 0) //error -> no error
             {
                 _errors--;
-                OnStatRender(_errors);
+                OnErrorCountChanged(_errors);
             }
         }
 
         /// <summary>
-        /// Raises DeletableCountChanged only when it has subscribers.
+        /// Raises ErrorCountChanged only when it has subscribers.
         /// </summary>
-        private void OnStatRender(int e)
+        private void OnErrorCountChanged(int e)
         {
-            if (DeletableCountChanged != null)
+            if (ErrorCountChanged != null)
             {
-                DeletableCountChanged(this, new DeletableCountChangedEventArgs(e));
+                ErrorCountChanged(this, new ErrorCountChangedEventArgs(e));
             }
         }
 
-        public int FixedStockCount
+        public int ErrorCount
         {
             get { return _errors; }
         }

@@ -38,7 +38,7 @@ namespace StockTicker.UI
         {
             foreach (PortfolioManagementTab tab in this.customTabControl.Tabs)
             {
-                tab.DeletableCountChanged -= new PortfolioManagementTab.DeletableCountChangedHandler(tab_OnDeletableCountChanged);                
+                tab.ErrorCountChanged -= new PortfolioManagementTab.ErrorCountChangedHandler(tab_OnErrorCountChanged);                
             }
             
             this.customTabControl.Clear();
@@ -46,7 +46,7 @@ namespace StockTicker.UI
             foreach (Portfolio portfolio in this.manager)
             {
                 PortfolioManagementTab tab = new PortfolioManagementTab(portfolio.Name, portfolio.Stocks);
-                tab.DeletableCountChanged += new PortfolioManagementTab.DeletableCountChangedHandler(tab_OnDeletableCountChanged);
+                tab.ErrorCountChanged += new PortfolioManagementTab.ErrorCountChangedHandler(tab_OnErrorCountChanged);
                 tab.ParentForm = this;
 
                 this.customTabControl.AddTab(tab, false);
@@ -62,29 +62,29 @@ namespace StockTicker.UI
         }
 
         /// <summary>
-        /// Checks every tab, not just the sender. OK stays disabled while any tab holds a fixed
-        /// stock.
+        /// Checks every tab, not just the sender. OK stays disabled while any tab holds a cell with
+        /// an error.
         /// </summary>
-        private void tab_OnDeletableCountChanged(object sender, PortfolioManagementTab.DeletableCountChangedEventArgs e)
+        private void tab_OnErrorCountChanged(object sender, PortfolioManagementTab.ErrorCountChangedEventArgs e)
         {
-            bool fixedStockFound = false;
+            bool errorFound = false;
             foreach (PortfolioManagementTab tab in this.customTabControl.Tabs)
             {
-                if (tab.FixedStockCount > 0)
+                if (tab.ErrorCount > 0)
                 {
-                    fixedStockFound = true;
+                    errorFound = true;
                     break;
                 }
             }
 
-            this.OKButton.Enabled = !fixedStockFound;
+            this.OKButton.Enabled = !errorFound;
         }
 
         private void NewButton_Click(object sender, EventArgs e)
         {
             string name = this.GetValidTabName();
             PortfolioManagementTab newTab = new PortfolioManagementTab(name, new List<Stock>());
-            newTab.DeletableCountChanged += new PortfolioManagementTab.DeletableCountChangedHandler(tab_OnDeletableCountChanged);
+            newTab.ErrorCountChanged += new PortfolioManagementTab.ErrorCountChangedHandler(tab_OnErrorCountChanged);
             newTab.ParentForm = this;
 
             this.customTabControl.AddTab(newTab, true);
@@ -227,7 +227,7 @@ namespace StockTicker.UI
                         {
                             this.customTabControl.RemoveTab(activeTab);
                             // The removed tab may have been the one holding OK back.
-                            this.tab_OnDeletableCountChanged(activeTab, null);
+                            this.tab_OnErrorCountChanged(activeTab, null);
                         }
 
                         this.EnableDeletion();
