@@ -18,8 +18,8 @@ namespace StockTicker.UI
     private Settings settings;
     private ComponentManager componentManager;
     private IContainer components;
-    private CustomButton buttonOk;
     private CustomButton buttonCancel;
+    private CustomButton buttonOk;
     private StockListControl stockListControl;
     #endregion Fields 
 
@@ -104,22 +104,22 @@ namespace StockTicker.UI
     private void InitializeComponent()
     {
       System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(StocksWindow));
-      this.buttonOk = new StockTicker.Controls.CustomButton();
       this.buttonCancel = new StockTicker.Controls.CustomButton();
+      this.buttonOk = new StockTicker.Controls.CustomButton();
       this.stockListControl = new StockTicker.UI.StockListControl();
       this.SuspendLayout();
       // 
-      // buttonOk
+      // buttonCancel
       // 
-      this.buttonOk.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Right)));
-      this.buttonOk.DialogResult = System.Windows.Forms.DialogResult.Cancel;
-      this.buttonOk.Location = new System.Drawing.Point(205, 218);
-      this.buttonOk.Name = "buttonOk";
-      this.buttonOk.Size = new System.Drawing.Size(77, 23);
-      this.buttonOk.TabIndex = 2;
-      this.buttonOk.Text = "&Cancel";
-      this.buttonOk.UseVisualStyleBackColor = true;
-      this.buttonOk.Click += new EventHandler((sender, eventArgs)
+      this.buttonCancel.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Right)));
+      this.buttonCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel;
+      this.buttonCancel.Location = new System.Drawing.Point(205, 218);
+      this.buttonCancel.Name = "buttonCancel";
+      this.buttonCancel.Size = new System.Drawing.Size(77, 23);
+      this.buttonCancel.TabIndex = 2;
+      this.buttonCancel.Text = "&Cancel";
+      this.buttonCancel.UseVisualStyleBackColor = true;
+      this.buttonCancel.Click += new EventHandler((sender, eventArgs)
         =>
           {
             Revert();
@@ -127,16 +127,16 @@ namespace StockTicker.UI
           }
       );
       // 
-      // buttonCancel
+      // buttonOk
       // 
-      this.buttonCancel.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Right)));
-      this.buttonCancel.Location = new System.Drawing.Point(122, 218);
-      this.buttonCancel.Name = "buttonCancel";
-      this.buttonCancel.Size = new System.Drawing.Size(77, 23);
-      this.buttonCancel.TabIndex = 1;
-      this.buttonCancel.Text = "&OK";
-      this.buttonCancel.UseVisualStyleBackColor = true;
-      this.buttonCancel.Click += new System.EventHandler(this.buttonSave_Click);
+      this.buttonOk.Anchor = ((System.Windows.Forms.AnchorStyles)((System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Right)));
+      this.buttonOk.Location = new System.Drawing.Point(122, 218);
+      this.buttonOk.Name = "buttonOk";
+      this.buttonOk.Size = new System.Drawing.Size(77, 23);
+      this.buttonOk.TabIndex = 1;
+      this.buttonOk.Text = "&OK";
+      this.buttonOk.UseVisualStyleBackColor = true;
+      this.buttonOk.Click += new System.EventHandler(this.buttonSave_Click);
       // 
       // stockListControl
       // 
@@ -153,11 +153,11 @@ namespace StockTicker.UI
       // 
       this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
       this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
-      this.CancelButton = this.buttonOk;
+      this.CancelButton = this.buttonCancel;
       this.ClientSize = new System.Drawing.Size(288, 245);
       this.Controls.Add(this.stockListControl);
-      this.Controls.Add(this.buttonOk);
       this.Controls.Add(this.buttonCancel);
+      this.Controls.Add(this.buttonOk);
       this.DoubleBuffered = true;
       this.Icon = ((System.Drawing.Icon)(resources.GetObject("$this.Icon")));
       this.MinimumSize = new System.Drawing.Size(300, 269);
