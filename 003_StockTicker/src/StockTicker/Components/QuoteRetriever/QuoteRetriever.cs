@@ -54,7 +54,7 @@ namespace StockTicker.Components.QuoteRetriever {
         private PortfolioManager portfolioManager;
         private Notifier notifier;
 
-        private volatile bool stopThread;
+        private volatile bool keepRunning;
         private Control syncInvoke;
 
         private int tryCounter;
@@ -98,15 +98,14 @@ namespace StockTicker.Components.QuoteRetriever {
             this.settings.SettingChanged += SettingsSettingChanged;
 
             quoteThread = new Thread(() => {
-                // Despite its name, stopThread holds true while the loop should keep running;
-                // Dispose sets it false.
-                stopThread = true;
+                // Dispose clears it to end the loop.
+                keepRunning = true;
                 // An empty portfolio gets an empty result at once, so listeners are updated before
                 // any download.
                 if (portfolioManager.GetActive().Stocks.Count == 0) {
                     raiseEvent(new List<Quote>());
                 }
-                while (stopThread) {
+                while (keepRunning) {
                     if (DateTime.Now >= refreshAt) {
                         string downloadedData = string.Empty;
                         List<Quote> quotes = new List<Quote>();
@@ -279,9 +278,9 @@ namespace StockTicker.Components.QuoteRetriever {
             string newQuoteProvider = string.Empty;
             tryCounter = 0;
 
-            // 0 and 1 follow the QuoteSource order (Yahoo, Msn). The setting itself is left as is;
-            // CreateQuoteInterfaces picks the other provider because the current one is now marked
-            // false. After a first switch the provider in use, the one that failed, is the other.
+            // The setting itself is left as is; CreateQuoteInterfaces picks the other provider
+            // because the current one is now marked false. After a first switch the provider in
+            // use, the one that failed, is the other.
             int failedSource = settings.Get<int>(QuoteSourceSetting);
             if (failedSource == (int)QuoteSource.Yahoo && !sourceStatus[QuoteSource.Yahoo]) {
                 failedSource = (int)QuoteSource.Msn;
@@ -289,11 +288,11 @@ namespace StockTicker.Components.QuoteRetriever {
                 failedSource = (int)QuoteSource.Yahoo;
             }
             switch (failedSource) {
-                case 0:
+                case (int)QuoteSource.Yahoo:
                     sourceStatus[QuoteSource.Yahoo] = false;
                     newQuoteProvider = "MSN";
                     break;
-                case 1:
+                case (int)QuoteSource.Msn:
                     sourceStatus[QuoteSource.Msn] = false;
                     newQuoteProvider = "Yahoo!";
                     break;
@@ -375,7 +374,7 @@ namespace StockTicker.Components.QuoteRetriever {
         protected virtual void Dispose(bool disposing) {
             if (disposing) {
                 // The loop ends after its current pass; the background thread is not joined.
-                stopThread = false;
+                keepRunning = false;
                 quoteThread = null;
                 if (syncInvoke != null) {
                     syncInvoke.Dispose();
