@@ -80,7 +80,7 @@ namespace StockTicker.Components.Updater
         }
 
         /// <summary>
-        /// Seta o URL do arquivo de atualização.
+        /// Sets the URL of the update file.
         /// </summary>
         /// <param name="value"></param>
         public string UpdateURL
@@ -89,7 +89,7 @@ namespace StockTicker.Components.Updater
             {
                 try
                 {
-                    Uri tempUri = new Uri(value);          // sanity check - test whether it's valid
+                    new Uri(value);          // sanity check - test whether it's valid
                     this.autoUpdateFileUrl = value;
                 }
                 catch (Exception)
@@ -180,7 +180,7 @@ namespace StockTicker.Components.Updater
             catch (Exception e)
             {
                 logger.ErrorException("Error downloading update", e);
-                this.notifier.FireNotification((object)this, "Error occurred when downloading update: " + e.Message);
+                this.notifier.FireNotification(this, "Error occurred when downloading update: " + e.Message);
             }
         }
 
@@ -228,7 +228,7 @@ namespace StockTicker.Components.Updater
 
             if (OnDownloadProgressChange != null)
             {
-                this.OnDownloadProgressChange((object)this, args);
+                this.OnDownloadProgressChange(this, args);
             }
 
         }
@@ -244,7 +244,7 @@ namespace StockTicker.Components.Updater
 
             if (OnDownloadUpdateComplete != null)
             {
-                this.OnDownloadUpdateComplete((object)this, args);
+                this.OnDownloadUpdateComplete(this, args);
             }
         }
 
@@ -268,7 +268,7 @@ namespace StockTicker.Components.Updater
             }
             catch (Exception e)
             {
-                this.notifier.FireNotification((object)this, "Error occurred when installing update: " + e.Message);
+                this.notifier.FireNotification(this, "Error occurred when installing update: " + e.Message);
             }
         }
 
@@ -327,7 +327,7 @@ namespace StockTicker.Components.Updater
                 {
                     logger.Info("** Still waiting to check for updates - just starting timer.");
                 }
-                this.updateTimer = new System.Timers.Timer((double)30000);
+                this.updateTimer = new System.Timers.Timer(30000);
                 this.updateTimer.Elapsed += new ElapsedEventHandler(this.OnTimerElapsed);
                 this.updateTimer.AutoReset = true;
                 this.updateTimer.Start();
@@ -401,10 +401,6 @@ namespace StockTicker.Components.Updater
         {
             if (disposing)
             {
-                if (this.notifier != null)
-                {
-                    this.notifier.Dispose();
-                }
                 if (this.eventsInvoker != null)
                 {
                     this.eventsInvoker.Dispose();
@@ -460,16 +456,16 @@ namespace StockTicker.Components.Updater
         /// </summary>
         private void Check(bool userInitiated)
         {
-            WaitCallback wc = state =>
+            WaitCallback checkCallback = state =>
             {
-                WebClient wcu = new WebClient();
-                wcu.DownloadStringCompleted += (s, completedArgs) =>
+                WebClient checkClient = new WebClient();
+                checkClient.DownloadStringCompleted += (s, completedArgs) =>
                 {
                     // hand the result over to the UI thread
-                    this.eventsInvoker.BeginInvoke(new DownloadStringCompletedEventHandler(this.wcu_DownloadStringCompleted), new object[] { s, completedArgs });
-                    wcu.Dispose();
+                    this.eventsInvoker.BeginInvoke(new DownloadStringCompletedEventHandler(this.checkClient_DownloadStringCompleted), new object[] { s, completedArgs });
+                    checkClient.Dispose();
                 };
-                wcu.DownloadStringAsync(new Uri(this.autoUpdateFileUrl), userInitiated);
+                checkClient.DownloadStringAsync(new Uri(this.autoUpdateFileUrl), userInitiated);
             };
 
             try
@@ -477,12 +473,12 @@ namespace StockTicker.Components.Updater
                 logger.Info("Now Checking for Updates... " + this.autoUpdateFileUrl);
                 this.updateSettings.LastCheckDate = DateTime.Now;
 
-                ThreadPool.QueueUserWorkItem(wc);
+                ThreadPool.QueueUserWorkItem(checkCallback);
             }
             catch (Exception e)
             {
                 logger.ErrorException("Error occurred on Check for Updates", e);
-                this.notifier.FireNotification((object)this, "Error occurred when checking for updates: " + e.Message);
+                this.notifier.FireNotification(this, "Error occurred when checking for updates: " + e.Message);
 
             }
         }
@@ -492,7 +488,7 @@ namespace StockTicker.Components.Updater
         /// </summary>
         /// <param name="sender"></param>
         /// <param name="e"></param>
-        private void wcu_DownloadStringCompleted(object sender, DownloadStringCompletedEventArgs e)
+        private void checkClient_DownloadStringCompleted(object sender, DownloadStringCompletedEventArgs e)
         {
             this.updateURL = null;          // reset update url for download to null
 
@@ -545,7 +541,7 @@ namespace StockTicker.Components.Updater
                                 if (File.Exists(this.updateLocalFilePath))
                                 {
                                     FileInfo fi = new FileInfo(this.updateLocalFilePath);
-                                    if (new FileInfo(this.updateLocalFilePath).Length == 0)
+                                    if (fi.Length == 0)
                                     {
                                         // there's a zero file, delete it and start again
                                         fi.Delete();
@@ -578,14 +574,14 @@ namespace StockTicker.Components.Updater
             {
                 // Got an error - fire notification, and set result value
                 logger.ErrorException("Error occurred on Check for Updates", e.Error);
-                this.notifier.FireNotification((object)this, "Error occurred when checking for updates: " + e.Error.Message);
+                this.notifier.FireNotification(this, "Error occurred when checking for updates: " + e.Error.Message);
                 args.Result = CheckForUpdatesResult.Error;
             }
 
             if (OnCheckForUpdatesComplete != null)
             {
                 // Fire the event
-                this.OnCheckForUpdatesComplete((object)this, args);
+                this.OnCheckForUpdatesComplete(this, args);
             }
         }
 
