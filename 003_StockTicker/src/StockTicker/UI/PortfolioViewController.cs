@@ -32,10 +32,6 @@ namespace StockTicker.UI
             // init quote list
             quotes = new List<Quote>();
 
-            // init handler
-            EventHandler showStocksEventHandler = null;
-            EventHandler onQuoteDoubleClicked = null;
-
             // create window
             window = new PortfolioView();
 
@@ -50,19 +46,14 @@ namespace StockTicker.UI
 
             // default values
             this.settings.SetIfNonexistent<string>(PortfolioView.ColumnsString, PortfolioView.DefaultColumns);
-            Color defForeColor = Color.Gray;
-            this.settings.SetIfNonexistent<int>(PortfolioView.ForegroundColorSetting, defForeColor.ToArgb());
-            Color defBackColor = Color.FromArgb(0, 0, 20);
-            this.settings.SetIfNonexistent<int>(PortfolioView.BackgroundColorSetting, defBackColor.ToArgb());
-            Color defErrorColor = Color.Yellow;
-            this.settings.SetIfNonexistent<int>(PortfolioView.ErrorColorSetting, defErrorColor.ToArgb());
-            bool defAlwaysOnTop = false;
-            this.settings.SetIfNonexistent<bool>(PortfolioView.AlwaysOnTopSetting, defAlwaysOnTop);
+            this.settings.SetIfNonexistent<int>(PortfolioView.ForegroundColorSetting, Color.Gray.ToArgb());
+            this.settings.SetIfNonexistent<int>(PortfolioView.BackgroundColorSetting, Color.FromArgb(0, 0, 20).ToArgb());
+            this.settings.SetIfNonexistent<int>(PortfolioView.ErrorColorSetting, Color.Yellow.ToArgb());
+            this.settings.SetIfNonexistent<bool>(PortfolioView.AlwaysOnTopSetting, false);
 
             // this is necessary because serializing Settings removes anything in the font face (?)
             // also copy face name to font name as well
-            int defSize = 9;
-            this.settings.SetIfNonexistent<int>(PortfolioView.FontSizeSetting, defSize);
+            this.settings.SetIfNonexistent<int>(PortfolioView.FontSizeSetting, 9);
             string defFaceName = "Arial";
             if (this.settings.HasSetting(PortfolioView.FontSetting))
             {
@@ -99,18 +90,18 @@ namespace StockTicker.UI
             }
 
             // show stocks button
-            window.StocksButtonClick += showStocksEventHandler ?? (showStocksEventHandler = (sender, e) =>
+            window.StocksButtonClick += (sender, e) =>
             {
                 componentManager.Get<StocksWindowController>().Visible = true;
-            });
+            };
 
             // open URLs
-            window.OnQuoteDoubleClicked += onQuoteDoubleClicked ?? (onQuoteDoubleClicked = (sender, e) =>
+            window.OnQuoteDoubleClicked += (sender, e) =>
                 {
                     // The quote is recovered from the sender, which the view sets to the clicked
                     // Quote.
                     componentManager.Get<QuoteRetriever>().OpenQuoteInWebBrowser(sender as Quote);
-                });
+                };
 
             // load the size and visibility
             if(this.HasSavedSize)

@@ -57,10 +57,8 @@ namespace StockTicker.UI
           logger.Info("This instance of Stock Ticker is running in high-DPI mode. Adjusting controls on the stock window.");
           buttonMoveDownStock.Left += 80;
           buttonMoveUpStock.Left += 80;
-          // The width grows twice, 80 pixels in all, matching the 80 pixel shift of the move
-          // buttons.
-          listboxStocks.Width += 40;
-          listboxStocks.Width += 40;
+          // The width grows by 80 pixels, matching the 80 pixel shift of the move buttons.
+          listboxStocks.Width += 80;
         }
       }
 

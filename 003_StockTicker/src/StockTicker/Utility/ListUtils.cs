@@ -16,8 +16,7 @@ namespace StockTicker.Utility
             {
                 // Disposes every item, then empties the list. A null list is ignored, and a null
                 // element throws.
-                IDisposable o = (IDisposable)obj;
-                o.Dispose();
+                obj.Dispose();
             }
             list.Clear();
         }

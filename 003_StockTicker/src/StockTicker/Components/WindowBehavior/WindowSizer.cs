@@ -56,12 +56,12 @@ namespace StockTicker.Components.WindowBehavior
                 DragArea = GetAreaDrag(e.Location);
                 if (DragArea != AreaEnum.None)
                 {
-                    ((Form)form).Cursor = Cursors.SizeWE;
+                    form.Cursor = Cursors.SizeWE;
                     return; 
                 }
                 else
                 {
-                    ((Form)form).Cursor = Cursors.Default;
+                    form.Cursor = Cursors.Default;
                     return; 
                 }
             }
@@ -77,7 +77,7 @@ namespace StockTicker.Components.WindowBehavior
                     // MinimumSize.Width.
                     if (form.MinimumSize.Width <= form.Width + diffX)
                     {
-                        form.SetBounds(((Form)form).Left - diffX, ((Form)form).Top, ((Form)form).Width + diffX, ((Form)form).Height);
+                        form.SetBounds(form.Left - diffX, form.Top, form.Width + diffX, form.Height);
                         return; 
                     }
 
@@ -86,8 +86,8 @@ namespace StockTicker.Components.WindowBehavior
                 {
                     // The right edge follows the cursor, so LastPoint must advance. From 197 to
                     // 207, the width grows by 10.
-                    int diffXA = LastPoint.X - e.X;
-                    ((Form)form).Width -= diffXA;
+                    int diffX = LastPoint.X - e.X;
+                    form.Width -= diffX;
                     LastPoint = e.Location;
                     return;
                 }
