@@ -36,10 +36,10 @@ namespace StockTicker.Utility
                 // Small values keep all their decimals. For 0.005, the fraction text "0.005" minus
                 // the leading "0." leaves 3 digits, so the result is rounded to 3 places: "0.005".
                 // The text is fixed-point, as the default form writes 0.000005 as "5E-06".
-                double doub = value - (int)value;
-                string two = doub.ToString("0.#####################");
-                two = two.Substring(2, two.Length - 2);
-                s = Math.Round((decimal)value, two.Length).ToString();
+                double fraction = value - (int)value;
+                string fractionDigits = fraction.ToString("0.#####################");
+                fractionDigits = fractionDigits.Substring(2, fractionDigits.Length - 2);
+                s = Math.Round((decimal)value, fractionDigits.Length).ToString();
             }
             return s;
         }

@@ -121,7 +121,7 @@ namespace StockTicker.Components.QuoteRetriever
 
                             // The exchange is taken from the requested stock, not from the prefix
                             // in the reply.
-                            SetQuoteExchangeSymbol(ref quote, xmlReader.GetAttribute("Symbol"), stocks[symbolNumber].Exchange);
+                            SetQuoteExchangeSymbol(quote, xmlReader.GetAttribute("Symbol"), stocks[symbolNumber].Exchange);
 
                             // An invalid symbol comes back with an empty price; a bad exchange
                             // keeps its own status.
@@ -182,7 +182,7 @@ namespace StockTicker.Components.QuoteRetriever
                             {
                                 symbolIndex += "Symbol: ".Length;
                                 string symbol = xmlReader.Value.Substring(symbolIndex, xmlReader.Value.Length - symbolIndex).Trim();
-                                SetQuoteExchangeSymbol(ref quote, symbol, stocks[symbolNumber].Exchange);
+                                SetQuoteExchangeSymbol(quote, symbol, stocks[symbolNumber].Exchange);
 
                                 // If the exchange is bad then Status should already be set.
                                 // Otherwise assume it is the symbol that is bad
@@ -214,7 +214,7 @@ namespace StockTicker.Components.QuoteRetriever
         /// Strips a known exchange prefix from the reply symbol. A symbol with an unrecognised
         /// prefix is kept whole.
         /// </summary>
-        private void SetQuoteExchangeSymbol(ref Quote quote, string inSymbol, Exchange exchange)
+        private void SetQuoteExchangeSymbol(Quote quote, string inSymbol, Exchange exchange)
         {
             if (inSymbol.StartsWith("CA:"))
             {

@@ -45,7 +45,7 @@ namespace StockTicker.Components.QuoteRetriever
 				var quote   = new Quote();
 				// Field commas must become tabs before the quote characters are removed, because
 				// afterwards a comma inside a name can no longer be told from a separator.
-				var newLine = replaceCommasInsideQuotes(line);
+				var newLine = replaceCommasOutsideQuotes(line);
 				// clear out all of the markup characters. At this point they are useless and will
 				// inhibit quote symbol matching later on.
 				var split    = newLine.Replace("\"", string.Empty).Split('\t');
@@ -54,10 +54,10 @@ namespace StockTicker.Components.QuoteRetriever
 				if (split.Length >= 6)
 				{
 					quote.Name = parseNameFromYahooQuoteName(split[0]);
-					parseYahooSymbol(ref quote, split[1]);
+					parseYahooSymbol(quote, split[1]);
 					// The suffix must be removed first; turning dashes into dots earlier would
 					// make "BAC-PRB.TO" ambiguous to split.
-					parseSymbolIntoSymbolAndExchange(quote);
+					restoreDotsInSymbol(quote);
 
 					// attach the note of the matching stock in the portfolio
 					quote.Note = parseNoteIntoQuote(stocks, quote.Symbol, quote.Exchange);
@@ -106,9 +106,9 @@ namespace StockTicker.Components.QuoteRetriever
 		{
 			// Symbols match regardless of case, but the exchange must match exactly; the first
 			// matching stock supplies the note.
-			var file = portfolio.Find(stock => stock.Symbol.Equals(symbol, StringComparison.OrdinalIgnoreCase) && stock.Exchange == exchange);
-			if (file != null)
-				return file.Note;
+			var matchingStock = portfolio.Find(stock => stock.Symbol.Equals(symbol, StringComparison.OrdinalIgnoreCase) && stock.Exchange == exchange);
+			if (matchingStock != null)
+				return matchingStock.Note;
 			return string.Empty;
 		}
 
@@ -119,7 +119,7 @@ namespace StockTicker.Components.QuoteRetriever
 		/// </summary>
 		/// <param name="quoteRecord"></param>
 		/// <returns></returns>
-		private string replaceCommasInsideQuotes(string quoteRecord)
+		private string replaceCommasOutsideQuotes(string quoteRecord)
 		{
 			var recordBuilder = new StringBuilder(quoteRecord);
 			var inQuotedSegment = false;
@@ -147,19 +147,18 @@ namespace StockTicker.Components.QuoteRetriever
 		/// This just changes symbols back to 'normal'.
 		/// </summary>
 		/// <param name="quote"></param>
-		private void parseSymbolIntoSymbolAndExchange(Quote quote)
+		private void restoreDotsInSymbol(Quote quote)
 		{
 			quote.Symbol = quote.Symbol.Replace("-", ".");
 		}
 
 		private string parseNameFromYahooQuoteName(string name)
 		{
-			var trimmedName = name;
-			return trimmedName.TrimEnd(',');
+			return name.TrimEnd(',');
 		}
 
 
-		private void parseYahooSymbol(ref Quote quote, string symbol)
+		private void parseYahooSymbol(Quote quote, string symbol)
 		{
 			// Yahoo tags symbols with a suffix to determine 
 			// what exchange they're on.

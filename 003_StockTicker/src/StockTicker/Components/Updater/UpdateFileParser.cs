@@ -27,7 +27,7 @@ namespace StockTicker.Components.Updater
 	public class UpdateFileParser
 	{
 		private static readonly Logger log = LogManager.GetCurrentClassLogger();
-		private string newContents;
+		private string updateFileContents;
 
 		/// <summary>
 		/// Creates a new UpdateFileParser that can parse a given UpdateDescription.xml file.
@@ -35,7 +35,7 @@ namespace StockTicker.Components.Updater
 		/// <param name="updateFileContents">The contents of the update file.</param>
 		public UpdateFileParser(string updateFileContents)
 		{
-			newContents = updateFileContents;
+			this.updateFileContents = updateFileContents;
 		}
 
 		/// <summary>
@@ -48,12 +48,12 @@ namespace StockTicker.Components.Updater
 
 			var updates = new System.Collections.Generic.List<UpdateDescription>();
 
-			if (newContents == null || newContents.Length == 0)
+			if (updateFileContents == null || updateFileContents.Length == 0)
 				return updates;
 
 			try
 			{
-				using (var stream = new MemoryStream(Encoding.UTF8.GetBytes(newContents)))
+				using (var stream = new MemoryStream(Encoding.UTF8.GetBytes(updateFileContents)))
 				{
 					using (var reader = new XmlTextReader(stream))
 					{
