@@ -53,7 +53,7 @@ public class WindowAndOptionsTests
     public void OptionTabsRefuseBadInputWithTheFloatingErrorBox()
     {
         CheckCanSave(new TickerOptionsControl(), "comboBoxFontSize", "abc", "12");
-        CheckCanSave(new GeneralOptionsControl(), "times", "0", "7");
+        CheckCanSave(new GeneralOptionsControl(), "daysTextBox", "0", "7");
         CheckCanSave(new QuoteRetrievalOptionsControl(), "refreshEverytextBox", "150", "30");
     }
 

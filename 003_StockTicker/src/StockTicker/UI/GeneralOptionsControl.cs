@@ -17,7 +17,7 @@ namespace StockTicker.UI
 		private System.Windows.Forms.ColorDialog colorChooser;
 		private System.Windows.Forms.Label checkForUpdatesFreqLabel;
 		private System.Windows.Forms.Panel radioButtonGroup;
-		private System.Windows.Forms.TextBox times;
+		private System.Windows.Forms.TextBox daysTextBox;
 		private System.Windows.Forms.RadioButton checkForUpdatesXDays;
 		private System.Windows.Forms.RadioButton checkForUpdatesOnStartup;
 		private System.Windows.Forms.RadioButton dontCheckForUpdates;
@@ -34,8 +34,8 @@ namespace StockTicker.UI
 			
 			startupCheckbox.Text = "Start " + ProductInfo.GetName() + " When Windows Starts";
 			
-			// Brings times.Enabled in line with the default radio choice ("Never"), so the day box
-			// starts disabled.
+			// Brings daysTextBox.Enabled in line with the default radio choice ("Never"), so the day
+			// box starts disabled.
 			checkForUpdates_CheckedChanged(this, EventArgs.Empty);
 		}
 		
@@ -60,21 +60,21 @@ namespace StockTicker.UI
 			switch (componentManager.Get<UpdateManager>().GetConfiguration().When)
 			{
 				case WhenToCheckForUpdates.Off:
-					times.Enabled = false;
+					daysTextBox.Enabled = false;
 					dontCheckForUpdates.Checked = true;
 					break;
 				case WhenToCheckForUpdates.OnStartup:
-					times.Enabled = false;
+					daysTextBox.Enabled = false;
 					checkForUpdatesOnStartup.Checked = true;
 					break;
 				case WhenToCheckForUpdates.EveryXDays:
-					times.Enabled = true;
+					daysTextBox.Enabled = true;
 					checkForUpdatesXDays.Checked = true;
 					break;
 			}
 			// Days is filled in even when the box is disabled, so choosing "Every" shows the
 			// stored count.
-			times.Text = string.Empty + componentManager.Get<UpdateManager>().GetConfiguration().Days;
+			daysTextBox.Text = string.Empty + componentManager.Get<UpdateManager>().GetConfiguration().Days;
 		}
 
 		/// <summary>
@@ -90,7 +90,7 @@ namespace StockTicker.UI
 
 			// Assumes CanSave has already accepted the text. int.Parse throws on anything
 			// non-numeric.
-			int xdays = int.Parse(times.Text);
+			int xdays = int.Parse(daysTextBox.Text);
 
 			UpdateSettings updateSettings = new UpdateSettings();
 			// Puts the manager's last check time into the new settings instead of leaving it at
@@ -128,10 +128,10 @@ namespace StockTicker.UI
 			// The day count is checked even when "Every" is not selected, because SaveSettings
 			// always parses it. MaxLength 3 still allows "999", which fails here because it is
 			// above 365.
-			if (!int.TryParse(times.Text, out xdays) || xdays < 1 || xdays > 365)
+			if (!int.TryParse(daysTextBox.Text, out xdays) || xdays < 1 || xdays > 365)
 			{
 				string errorMsg = "Value must be between " + 1 + " and " + 365 + ".";
-				ShowErrorForm(times, errorMsg);
+				ShowErrorForm(daysTextBox, errorMsg);
 				return false;
 			}
 
@@ -145,7 +145,7 @@ namespace StockTicker.UI
 		{
 			// Shared by all three radios, so any change of choice re-evaluates whether the box is
 			// enabled.
-			times.Enabled = checkForUpdatesXDays.Checked;
+			daysTextBox.Enabled = checkForUpdatesXDays.Checked;
 		}
 		
 		/// <summary>
@@ -176,7 +176,7 @@ namespace StockTicker.UI
 			this.dontCheckForUpdates = new System.Windows.Forms.RadioButton();
 			this.checkForUpdatesXDays = new System.Windows.Forms.RadioButton();
 			this.checkForUpdatesOnStartup = new System.Windows.Forms.RadioButton();
-			this.times = new System.Windows.Forms.TextBox();
+			this.daysTextBox = new System.Windows.Forms.TextBox();
 			this.label4 = new System.Windows.Forms.Label();
 			this.radioButtonGroup.SuspendLayout();
 			this.SuspendLayout();
@@ -200,7 +200,7 @@ namespace StockTicker.UI
 			this.checkForUpdatesFreqLabel.Text = "Check for Updates:";
 			
 			this.radioButtonGroup.Controls.Add(this.label4);
-			this.radioButtonGroup.Controls.Add(this.times);
+			this.radioButtonGroup.Controls.Add(this.daysTextBox);
 			this.radioButtonGroup.Controls.Add(this.checkForUpdatesXDays);
 			this.radioButtonGroup.Controls.Add(this.checkForUpdatesOnStartup);
 			this.radioButtonGroup.Controls.Add(this.dontCheckForUpdates);
@@ -216,12 +216,12 @@ namespace StockTicker.UI
 			this.label4.TabIndex = 3;
 			this.label4.Text = "days";
 
-			this.times.Location = new System.Drawing.Point(65, 52);
-			this.times.MaxLength = 3;
-			this.times.Name = "xday";
-			this.times.Size = new System.Drawing.Size(30, 20);
-			this.times.TabIndex = 3;
-			this.times.Text = "7";
+			this.daysTextBox.Location = new System.Drawing.Point(65, 52);
+			this.daysTextBox.MaxLength = 3;
+			this.daysTextBox.Name = "xday";
+			this.daysTextBox.Size = new System.Drawing.Size(30, 20);
+			this.daysTextBox.TabIndex = 3;
+			this.daysTextBox.Text = "7";
 			
 			this.checkForUpdatesXDays.AutoSize = true;
 			this.checkForUpdatesXDays.Location = new System.Drawing.Point(9, 53);

@@ -33,7 +33,7 @@ namespace StockTicker.UI
 		/// <summary>
 		/// Load our settings into our own local vars.
 		/// </summary>
-		/// <param name="settings">Sekkings object.</param>
+		/// <param name="settings">Settings object.</param>
 		/// <param name="componentManager">Component manager object.</param>
 		public override void LoadSettings(Utility.Settings settings, Components.ComponentManager componentManager)
 		{

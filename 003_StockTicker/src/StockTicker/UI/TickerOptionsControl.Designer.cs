@@ -3,15 +3,15 @@ namespace StockTicker.UI {
         private System.ComponentModel.IContainer components;
         private System.Windows.Forms.CheckBox checkBoxAlwaysOnTop;
         private System.Windows.Forms.Label labelScrollSpeed;
-        private System.Windows.Forms.Label labelBackground;
-        private System.Windows.Forms.Label labelForeground;
-        private System.Windows.Forms.ColorDialog backgroundColorDialog;
+        private System.Windows.Forms.Label labelSpeedSlow;
+        private System.Windows.Forms.Label labelSpeedFast;
+        private System.Windows.Forms.ColorDialog colorDialog;
         private System.Windows.Forms.Label labelOpacity;
         private System.Windows.Forms.Label labelOpacityLow;
         private System.Windows.Forms.Label labelOpacityHigh;
         private Controls.CustomSliderControl sliderOpacity;
         private Controls.CustomSliderControl sliderScrollSpeed;
-        private System.Windows.Forms.Label labelSpeedFast;
+        private System.Windows.Forms.Label labelQuoteContent;
         private System.Windows.Forms.CheckBox checkBoxPrice;
         private System.Windows.Forms.CheckBox checkBoxChangePercentage;
         private System.Windows.Forms.CheckBox checkBoxChangeAmount;
@@ -25,7 +25,7 @@ namespace StockTicker.UI {
         private System.Windows.Forms.CheckBox checkBoxAntialias;
         private System.Windows.Forms.CheckBox checkBoxDirection;
         private System.Windows.Forms.CheckBox checkBoxNote;
-        private System.Windows.Forms.Label labelFquote1;
+        private System.Windows.Forms.Label labelColors;
         private System.Windows.Forms.Panel panelForeground;
         private System.Windows.Forms.Panel panelBackground;
         private System.Windows.Forms.Panel panelError;
@@ -50,15 +50,15 @@ namespace StockTicker.UI {
         {
             this.checkBoxAlwaysOnTop = new System.Windows.Forms.CheckBox();
             this.labelScrollSpeed = new System.Windows.Forms.Label();
-            this.labelBackground = new System.Windows.Forms.Label();
-            this.labelForeground = new System.Windows.Forms.Label();
-            this.backgroundColorDialog = new System.Windows.Forms.ColorDialog();
+            this.labelSpeedSlow = new System.Windows.Forms.Label();
+            this.labelSpeedFast = new System.Windows.Forms.Label();
+            this.colorDialog = new System.Windows.Forms.ColorDialog();
             this.labelOpacity = new System.Windows.Forms.Label();
             this.labelOpacityLow = new System.Windows.Forms.Label();
             this.labelOpacityHigh = new System.Windows.Forms.Label();
             this.sliderOpacity = new StockTicker.Controls.CustomSliderControl();
             this.sliderScrollSpeed = new StockTicker.Controls.CustomSliderControl();
-            this.labelSpeedFast = new System.Windows.Forms.Label();
+            this.labelQuoteContent = new System.Windows.Forms.Label();
             this.checkBoxPrice = new System.Windows.Forms.CheckBox();
             this.checkBoxChangePercentage = new System.Windows.Forms.CheckBox();
             this.checkBoxChangeAmount = new System.Windows.Forms.CheckBox();
@@ -72,7 +72,7 @@ namespace StockTicker.UI {
             this.checkBoxAntialias = new System.Windows.Forms.CheckBox();
             this.checkBoxDirection = new System.Windows.Forms.CheckBox();
             this.checkBoxNote = new System.Windows.Forms.CheckBox();
-            this.labelFquote1 = new System.Windows.Forms.Label();
+            this.labelColors = new System.Windows.Forms.Label();
             this.panelError = new System.Windows.Forms.Panel();
             this.labelError = new System.Windows.Forms.Label();
             this.panelBackground = new System.Windows.Forms.Panel();
@@ -100,28 +100,28 @@ namespace StockTicker.UI {
             this.labelScrollSpeed.TabIndex = 2;
             this.labelScrollSpeed.Text = "Scroll Speed:";
             // 
-            // labelBackground
+            // labelSpeedSlow
             // 
-            this.labelBackground.AutoSize = true;
-            this.labelBackground.Location = new System.Drawing.Point(98, 271);
-            this.labelBackground.Name = "labelBackground";
-            this.labelBackground.Size = new System.Drawing.Size(30, 13);
-            this.labelBackground.TabIndex = 3;
-            this.labelBackground.Text = "Slow";
+            this.labelSpeedSlow.AutoSize = true;
+            this.labelSpeedSlow.Location = new System.Drawing.Point(98, 271);
+            this.labelSpeedSlow.Name = "labelSpeedSlow";
+            this.labelSpeedSlow.Size = new System.Drawing.Size(30, 13);
+            this.labelSpeedSlow.TabIndex = 3;
+            this.labelSpeedSlow.Text = "Slow";
             // 
-            // labelForeground
+            // labelSpeedFast
             // 
-            this.labelForeground.AutoSize = true;
-            this.labelForeground.Location = new System.Drawing.Point(230, 271);
-            this.labelForeground.Name = "labelForeground";
-            this.labelForeground.Size = new System.Drawing.Size(27, 13);
-            this.labelForeground.TabIndex = 4;
-            this.labelForeground.Text = "Fast";
+            this.labelSpeedFast.AutoSize = true;
+            this.labelSpeedFast.Location = new System.Drawing.Point(230, 271);
+            this.labelSpeedFast.Name = "labelSpeedFast";
+            this.labelSpeedFast.Size = new System.Drawing.Size(27, 13);
+            this.labelSpeedFast.TabIndex = 4;
+            this.labelSpeedFast.Text = "Fast";
             // 
-            // backgroundColorDialog
+            // colorDialog
             // 
-            this.backgroundColorDialog.FullOpen = true;
-            this.backgroundColorDialog.ShowHelp = true;
+            this.colorDialog.FullOpen = true;
+            this.colorDialog.ShowHelp = true;
             // 
             // labelOpacity
             // 
@@ -172,14 +172,14 @@ namespace StockTicker.UI {
             this.sliderScrollSpeed.TabIndex = 1;
             this.sliderScrollSpeed.Value = 1;
             // 
-            // labelSpeedFast
+            // labelQuoteContent
             // 
-            this.labelSpeedFast.AutoSize = true;
-            this.labelSpeedFast.Location = new System.Drawing.Point(16, 161);
-            this.labelSpeedFast.Name = "labelSpeedFast";
-            this.labelSpeedFast.Size = new System.Drawing.Size(111, 13);
-            this.labelSpeedFast.TabIndex = 13;
-            this.labelSpeedFast.Text = "Stock Quote Content:";
+            this.labelQuoteContent.AutoSize = true;
+            this.labelQuoteContent.Location = new System.Drawing.Point(16, 161);
+            this.labelQuoteContent.Name = "labelQuoteContent";
+            this.labelQuoteContent.Size = new System.Drawing.Size(111, 13);
+            this.labelQuoteContent.TabIndex = 13;
+            this.labelQuoteContent.Text = "Stock Quote Content:";
             // 
             // checkBoxPrice
             // 
@@ -340,14 +340,14 @@ namespace StockTicker.UI {
             this.checkBoxNote.Text = "Note";
             this.checkBoxNote.UseVisualStyleBackColor = true;
             // 
-            // labelFquote1
+            // labelColors
             // 
-            this.labelFquote1.AutoSize = true;
-            this.labelFquote1.Location = new System.Drawing.Point(16, 39);
-            this.labelFquote1.Name = "labelFquote1";
-            this.labelFquote1.Size = new System.Drawing.Size(39, 13);
-            this.labelFquote1.TabIndex = 57;
-            this.labelFquote1.Text = "Colors";
+            this.labelColors.AutoSize = true;
+            this.labelColors.Location = new System.Drawing.Point(16, 39);
+            this.labelColors.Name = "labelColors";
+            this.labelColors.Size = new System.Drawing.Size(39, 13);
+            this.labelColors.TabIndex = 57;
+            this.labelColors.Text = "Colors";
             // 
             // panelError
             // 
@@ -387,8 +387,8 @@ namespace StockTicker.UI {
             this.panelForeground.Size = new System.Drawing.Size(24, 24);
             this.panelForeground.TabIndex = 51;
             this.panelForeground.Click += new System.EventHandler((s,e) => {
-                backgroundColorDialog.Color = panelForeground.BackColor;
-                if (backgroundColorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK) { panelForeground.BackColor = backgroundColorDialog.Color; }
+                colorDialog.Color = panelForeground.BackColor;
+                if (colorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK) { panelForeground.BackColor = colorDialog.Color; }
             });
             // 
             // labelForegroundText
@@ -413,7 +413,7 @@ namespace StockTicker.UI {
             // 
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
-            this.Controls.Add(this.labelFquote1);
+            this.Controls.Add(this.labelColors);
             this.Controls.Add(this.panelError);
             this.Controls.Add(this.labelError);
             this.Controls.Add(this.panelBackground);
@@ -433,14 +433,14 @@ namespace StockTicker.UI {
             this.Controls.Add(this.checkBoxChangeAmount);
             this.Controls.Add(this.checkBoxChangePercentage);
             this.Controls.Add(this.checkBoxPrice);
-            this.Controls.Add(this.labelSpeedFast);
+            this.Controls.Add(this.labelQuoteContent);
             this.Controls.Add(this.sliderScrollSpeed);
             this.Controls.Add(this.sliderOpacity);
             this.Controls.Add(this.labelOpacityHigh);
             this.Controls.Add(this.labelOpacityLow);
             this.Controls.Add(this.labelOpacity);
-            this.Controls.Add(this.labelForeground);
-            this.Controls.Add(this.labelBackground);
+            this.Controls.Add(this.labelSpeedFast);
+            this.Controls.Add(this.labelSpeedSlow);
             this.Controls.Add(this.labelScrollSpeed);
             this.Controls.Add(this.checkBoxAlwaysOnTop);
             this.Name = "TickerOptionsControl";

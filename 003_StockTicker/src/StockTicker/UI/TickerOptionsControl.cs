@@ -142,16 +142,16 @@ namespace StockTicker.UI {
         /// current color lets the dialog open on that color, and Cancel leaves the panel as it was.
         /// </summary>
         private void PanelBackgroundClick(object sender, System.EventArgs e) {
-            backgroundColorDialog.Color = panelBackground.BackColor;
-            if (backgroundColorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK) {
-                panelBackground.BackColor = backgroundColorDialog.Color;
+            colorDialog.Color = panelBackground.BackColor;
+            if (colorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK) {
+                panelBackground.BackColor = colorDialog.Color;
             }
         }
 
         private void PanelErrorClick(object sender, System.EventArgs e) {
-            backgroundColorDialog.Color = panelError.BackColor;
-            if (backgroundColorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK) {
-                panelError.BackColor = backgroundColorDialog.Color;
+            colorDialog.Color = panelError.BackColor;
+            if (colorDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK) {
+                panelError.BackColor = colorDialog.Color;
             }
         }
 
