@@ -66,7 +66,7 @@ Public Class StockSymbols
     Private Shared m_ChkStockStopped As System.Threading.ManualResetEvent
 
 
-    Private Shared m_evts(1) As System.Threading.ManualResetEvent   'Keer alle events op die in de thread gewacht kunnen worden
+    Private Shared m_evts(1) As System.Threading.ManualResetEvent   'All the events that the worker thread waits on
 
     Private Sub StockThread()
 

@@ -20,16 +20,16 @@ Partial Public Class frmAddSymbols
     'Do not modify it using the code editor.
     Friend WithEvents lstSymbols As System.Windows.Forms.ListBox
     Friend WithEvents lblSymbol As System.Windows.Forms.Label
-    Friend WithEvents bntAdd As System.Windows.Forms.Button
+    Friend WithEvents btnAdd As System.Windows.Forms.Button
     Friend WithEvents txtStockSymbol As System.Windows.Forms.TextBox
-    Friend WithEvents bntRemove As System.Windows.Forms.Button
+    Friend WithEvents btnRemove As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents Button1 As System.Windows.Forms.Button
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.lstSymbols = New System.Windows.Forms.ListBox
         Me.lblSymbol = New System.Windows.Forms.Label
-        Me.bntAdd = New System.Windows.Forms.Button
-        Me.bntRemove = New System.Windows.Forms.Button
+        Me.btnAdd = New System.Windows.Forms.Button
+        Me.btnRemove = New System.Windows.Forms.Button
         Me.txtStockSymbol = New System.Windows.Forms.TextBox
         Me.btnCancel = New System.Windows.Forms.Button
         Me.Button1 = New System.Windows.Forms.Button
@@ -50,23 +50,23 @@ Partial Public Class frmAddSymbols
         Me.lblSymbol.TabIndex = 1
         Me.lblSymbol.Text = "Stock Symbol:"
         '
-        'bntAdd
+        'btnAdd
         '
-        Me.bntAdd.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.bntAdd.Location = New System.Drawing.Point(88, 123)
-        Me.bntAdd.Name = "bntAdd"
-        Me.bntAdd.Size = New System.Drawing.Size(64, 24)
-        Me.bntAdd.TabIndex = 2
-        Me.bntAdd.Text = "Add"
+        Me.btnAdd.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnAdd.Location = New System.Drawing.Point(88, 123)
+        Me.btnAdd.Name = "btnAdd"
+        Me.btnAdd.Size = New System.Drawing.Size(64, 24)
+        Me.btnAdd.TabIndex = 2
+        Me.btnAdd.Text = "Add"
         '
-        'bntRemove
+        'btnRemove
         '
-        Me.bntRemove.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.bntRemove.Location = New System.Drawing.Point(152, 123)
-        Me.bntRemove.Name = "bntRemove"
-        Me.bntRemove.Size = New System.Drawing.Size(64, 24)
-        Me.bntRemove.TabIndex = 3
-        Me.bntRemove.Text = "Remove"
+        Me.btnRemove.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnRemove.Location = New System.Drawing.Point(152, 123)
+        Me.btnRemove.Name = "btnRemove"
+        Me.btnRemove.Size = New System.Drawing.Size(64, 24)
+        Me.btnRemove.TabIndex = 3
+        Me.btnRemove.Text = "Remove"
         '
         'txtStockSymbol
         '
@@ -101,8 +101,8 @@ Partial Public Class frmAddSymbols
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.Button1)
         Me.Controls.Add(Me.txtStockSymbol)
-        Me.Controls.Add(Me.bntRemove)
-        Me.Controls.Add(Me.bntAdd)
+        Me.Controls.Add(Me.btnRemove)
+        Me.Controls.Add(Me.btnAdd)
         Me.Controls.Add(Me.lblSymbol)
         Me.Controls.Add(Me.lstSymbols)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog

@@ -9,7 +9,7 @@ Public Class frmAddSymbols
 
     End Sub
 
-    Private Sub bntAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles bntAdd.Click
+    Private Sub btnAdd_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAdd.Click
         If Len(txtStockSymbol.Text) = 0 Then
             Exit Sub
         End If
@@ -20,7 +20,7 @@ Public Class frmAddSymbols
         End If
     End Sub
 
-    Private Sub bntRemove_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles bntRemove.Click
+    Private Sub btnRemove_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRemove.Click
         ' SelectedIndex is -1 when nothing is selected, and RemoveAt(-1) would throw.
         If lstSymbols.SelectedIndex <> -1 Then
             lstSymbols.Items.RemoveAt(lstSymbols.SelectedIndex)

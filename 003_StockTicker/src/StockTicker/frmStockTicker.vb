@@ -57,28 +57,28 @@ Public Class frmStockTicker
 
 #Region "Scroll Speed"
     ''' <summary>
-    ''' Fast uses the smallest interval, with Slow 75, Medium 40 and Fast 20. The checks stay
-    ''' exclusive so SaveControlSettings finds exactly one.
+    ''' Fast uses the smallest interval (see GlobalModule). The checks stay exclusive so
+    ''' SaveControlSettings finds exactly one.
     ''' </summary>
     Private Sub mnuSS_ScrollSpeed_Slow_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSS_ScrollSpeed_Slow.Click
-        StockSymbols1.ScrollSpeedInterval = 75
-        SponsorStockSymbols1.ScrollSpeedInterval = 75
+        StockSymbols1.ScrollSpeedInterval = GlobalModule.ScrollSpeed_Slow
+        SponsorStockSymbols1.ScrollSpeedInterval = GlobalModule.ScrollSpeed_Slow
         mnuSS_ScrollSpeed_Slow.Checked = True
         If mnuSS_ScrollSpeed_Medium.Checked Then mnuSS_ScrollSpeed_Medium.Checked = False
         If mnuSS_ScrollSpeed_Fast.Checked Then mnuSS_ScrollSpeed_Fast.Checked = False
     End Sub
 
     Private Sub mnuSS_ScrollSpeed_Medium_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSS_ScrollSpeed_Medium.Click
-        StockSymbols1.ScrollSpeedInterval = 40
-        SponsorStockSymbols1.ScrollSpeedInterval = 40
+        StockSymbols1.ScrollSpeedInterval = GlobalModule.ScrollSpeed_Medium
+        SponsorStockSymbols1.ScrollSpeedInterval = GlobalModule.ScrollSpeed_Medium
         mnuSS_ScrollSpeed_Medium.Checked = True
         If mnuSS_ScrollSpeed_Slow.Checked Then mnuSS_ScrollSpeed_Slow.Checked = False
         If mnuSS_ScrollSpeed_Fast.Checked Then mnuSS_ScrollSpeed_Fast.Checked = False
     End Sub
 
     Private Sub mnuSS_ScrollSpeed_Fast_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSS_ScrollSpeed_Fast.Click
-        StockSymbols1.ScrollSpeedInterval = 20
-        SponsorStockSymbols1.ScrollSpeedInterval = 20
+        StockSymbols1.ScrollSpeedInterval = GlobalModule.ScrollSpeed_Fast
+        SponsorStockSymbols1.ScrollSpeedInterval = GlobalModule.ScrollSpeed_Fast
         mnuSS_ScrollSpeed_Fast.Checked = True
         If mnuSS_ScrollSpeed_Slow.Checked Then mnuSS_ScrollSpeed_Slow.Checked = False
         If mnuSS_ScrollSpeed_Medium.Checked Then mnuSS_ScrollSpeed_Medium.Checked = False
@@ -151,8 +151,6 @@ Public Class frmStockTicker
     End Sub
 
     Private Sub SaveControlSettings()
-        Dim nCheckState As Integer = 1
-
         ' Values are kept per user under the assembly name, in the "Settings" section.
         SaveSetting(System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Settings", "UpdateFrequency", StockSymbols1.UpdateFreqInterval)
 
@@ -184,8 +182,8 @@ Public Class frmStockTicker
 
             oRegKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\MICROSOFT\WINDOWS\CURRENTVERSION\RUN", True)
             If mnuSS_LaunchAtStartup.Checked Then
-                Dim sCurrentDir As String = System.Reflection.Assembly.GetExecutingAssembly().Location
-                oRegKey.SetValue("StockTicker", sCurrentDir)
+                Dim sProgramPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
+                oRegKey.SetValue("StockTicker", sProgramPath)
                 oRegKey.Close()
             Else
                 oRegKey.DeleteValue("StockTicker")
@@ -260,8 +258,8 @@ Public Class frmStockTicker
                 Registry.CurrentUser.CreateSubKey("SOFTWARE\MICROSOFT\WINDOWS\CURRENTVERSION\RUN")
                 oRegKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\MICROSOFT\WINDOWS\CURRENTVERSION\RUN", True)
             End If
-            Dim sCurrentDir As String = System.Reflection.Assembly.GetExecutingAssembly().Location
-            oRegKey.SetValue("StockTicker", sCurrentDir)
+            Dim sProgramPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
+            oRegKey.SetValue("StockTicker", sProgramPath)
             oRegKey.Close()
             SaveSetting(System.Reflection.Assembly.GetExecutingAssembly().GetName().Name, "Settings", "LaunchAtStartup", IIf(mnuSS_LaunchAtStartup.Checked = True, "Yes", "No"))
         End If
@@ -299,7 +297,7 @@ Public Class frmStockTicker
         Shell("rundll32.exe url.dll,FileProtocolHandler http://www.ticker-vendor.example/stocksponsor.asp", AppWinStyle.NormalFocus)
     End Sub
 
-    Private Sub mnuSS_BecomeSponser_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSS_BecomeSponsor.Click
+    Private Sub mnuSS_BecomeSponsor_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSS_BecomeSponsor.Click
         Shell("rundll32.exe url.dll,FileProtocolHandler http://www.ticker-vendor.example/stocksponsor.asp", AppWinStyle.NormalFocus)
 
     End Sub

@@ -113,10 +113,8 @@ Public Class frmTemplateForm
         GetWindowRect(CInt(m_hDesktop), m_rctDeskTop)
 
         'Find handle to Windows' Tray
-        Dim wtemp As String = "Shell_traywnd"
-        Dim ctemp As String = ""
         ' Looked up by window class. If no such window exists, the handle is 0.
-        m_hSystemTray = FindWindow(wtemp, ctemp)
+        m_hSystemTray = FindWindow("Shell_traywnd", "")
         GetWindowRect(CInt(m_hSystemTray), m_rctSystemTray)
     End Sub
 

@@ -36,19 +36,19 @@ Public Class MarqueeTests
         Using dialog As New frmAddSymbols()
             dialog.Show()
             dialog.txtStockSymbol.Text = ""
-            dialog.bntAdd.PerformClick()
+            dialog.btnAdd.PerformClick()
             Assert.Equal(0, dialog.lstSymbols.Items.Count)
             dialog.txtStockSymbol.Text = "MSFT"
-            dialog.bntAdd.PerformClick()
-            dialog.bntAdd.PerformClick()
+            dialog.btnAdd.PerformClick()
+            dialog.btnAdd.PerformClick()
             dialog.txtStockSymbol.Text = "IBM"
-            dialog.bntAdd.PerformClick()
+            dialog.btnAdd.PerformClick()
             Assert.Equal(New Object() {"MSFT", "IBM"}, dialog.lstSymbols.Items.Cast(Of Object)().ToArray())
             dialog.lstSymbols.SelectedIndex = -1
-            dialog.bntRemove.PerformClick()
+            dialog.btnRemove.PerformClick()
             Assert.Equal(2, dialog.lstSymbols.Items.Count)
             dialog.lstSymbols.SelectedIndex = 0
-            dialog.bntRemove.PerformClick()
+            dialog.btnRemove.PerformClick()
             Assert.Equal(New Object() {"IBM"}, dialog.lstSymbols.Items.Cast(Of Object)().ToArray())
         End Using
     End Sub
