@@ -26,7 +26,7 @@ namespace StockTicker.UI {
 
             // Ticker settings
             int speed = settings.Get<int>(TickerWindow.ScrollSpeedSetting);
-            bool aot = settings.Get<bool>(TickerWindow.AlwaysOnTopSetting);
+            bool alwaysOnTop = settings.Get<bool>(TickerWindow.AlwaysOnTopSetting);
             // Colors are stored as ARGB integers, alpha included, and SaveSettings writes them
             // back with ToArgb, so a load and save round-trips them unchanged.
             System.Drawing.Color foreColor = System.Drawing.Color.FromArgb(settings.Get<int>(TickerWindow.ForegroundColorSetting));
@@ -42,7 +42,7 @@ namespace StockTicker.UI {
             // The slider values come straight from settings. The designer gives speed a range of 1
             // to 20 and opacity a range of 10 to 100.
             sliderScrollSpeed.Value = speed;
-            checkBoxAlwaysOnTop.Checked = aot;
+            checkBoxAlwaysOnTop.Checked = alwaysOnTop;
             panelForeground.BackColor = foreColor;
             panelBackground.BackColor = backColor;
             sliderOpacity.Value = opacity;

@@ -3,8 +3,8 @@ using System;
 namespace StockTicker.Utility
 {
     /// <summary>
-    /// Contains pricing data for a specific stock at the given time the object
-    /// was created from a <see cref="QuoteFactory"/>
+    /// Contains pricing data for a specific stock at the time the quote parser
+    /// created the object
     /// </summary>
     public class Quote
     {

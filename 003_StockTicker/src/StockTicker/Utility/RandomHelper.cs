@@ -12,9 +12,9 @@ namespace StockTicker.Utility
         {
             // min equal to max is allowed and always returns min.
             if (min > max) throw new ArgumentOutOfRangeException("min cannot be greater than max");
-            double doubVal = r.NextDouble() * Math.Abs(max - min);
-            doubVal += min;
-            return Math.Round(doubVal, r.Next(3));
+            double value = r.NextDouble() * Math.Abs(max - min);
+            value += min;
+            return Math.Round(value, r.Next(3));
         }
     }
 }

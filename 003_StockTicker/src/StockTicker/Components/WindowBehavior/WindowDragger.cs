@@ -39,14 +39,14 @@ namespace StockTicker.Components.WindowBehavior
         {
             if (_dragging)
             {
-                Point PntCurrent = form.PointToScreen(e.Location);
+                Point currentPoint = form.PointToScreen(e.Location);
                 // A cursor move from screen (500,300) to (510,305) moves the form by (10,5).
-                int X = PntCurrent.X - LastPoint.X;
-                int Y = PntCurrent.Y - LastPoint.Y;
+                int deltaX = currentPoint.X - LastPoint.X;
+                int deltaY = currentPoint.Y - LastPoint.Y;
 
-                form.Location = new Point((form.Location.X + X), (form.Location.Y + Y));
+                form.Location = new Point((form.Location.X + deltaX), (form.Location.Y + deltaY));
 
-                LastPoint = PntCurrent;
+                LastPoint = currentPoint;
             }
 
         }
